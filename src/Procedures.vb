@@ -1107,6 +1107,100 @@ Module Procedures
 
     End Function
 
+    Public Function Busca_Count_Log(ByVal Tabela As String, ByVal Filtro As String) As Long
+        Return Busca_Count(Tabela, Filtro, CnBanco_Log)
+    End Function
+
+    Public Sub Excluir_Index(ByVal X_Log As Boolean, ByVal Tabela As String, ByVal Indice As String)
+        Try
+            Executar_Comando(If(X_Log, CnBanco_Log, CnBanco), "DECLARE @TABELA SYSNAME = ?, @INDICE SYSNAME = ?; " &
+                "IF EXISTS (SELECT 1 FROM SYS.INDEXES WHERE OBJECT_ID = OBJECT_ID(@TABELA) AND NAME = @INDICE) " &
+                "EXEC ('DROP INDEX ' + QUOTENAME(@INDICE) + ' ON ' + QUOTENAME(@TABELA))", Tabela, Indice)
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, False)
+        End Try
+    End Sub
+
+    ''' <summary>Drops the column, first dropping its default and the keys and indexes that hold it.</summary>
+    Public Sub Excluir_Coluna(ByVal X_Log As Boolean, ByVal Tabela As String, ByVal Coluna As String)
+        Try
+            Executar_Comando(If(X_Log, CnBanco_Log, CnBanco), "DECLARE @TABELA SYSNAME = ?, @COLUNA SYSNAME = ?, @SQL NVARCHAR(MAX) = N''; " &
+                "DECLARE @ID_TABELA INT = OBJECT_ID(@TABELA), @ID_COLUNA INT = COLUMNPROPERTY(OBJECT_ID(@TABELA), @COLUNA, 'COLUMNID'); " &
+                "IF @ID_COLUNA IS NOT NULL BEGIN " &
+                "SELECT @SQL = @SQL + N'ALTER TABLE ' + QUOTENAME(@TABELA) + N' DROP CONSTRAINT ' + QUOTENAME(NAME) + N'; ' FROM SYS.DEFAULT_CONSTRAINTS WHERE PARENT_OBJECT_ID = @ID_TABELA AND PARENT_COLUMN_ID = @ID_COLUNA; " &
+                "SELECT @SQL = @SQL + N'ALTER TABLE ' + QUOTENAME(OBJECT_NAME(FK.PARENT_OBJECT_ID)) + N' DROP CONSTRAINT ' + QUOTENAME(FK.NAME) + N'; ' FROM SYS.FOREIGN_KEYS FK " &
+                "WHERE EXISTS (SELECT 1 FROM SYS.FOREIGN_KEY_COLUMNS FKC WHERE FKC.CONSTRAINT_OBJECT_ID = FK.OBJECT_ID AND ((FKC.PARENT_OBJECT_ID = @ID_TABELA AND FKC.PARENT_COLUMN_ID = @ID_COLUNA) OR (FKC.REFERENCED_OBJECT_ID = @ID_TABELA AND FKC.REFERENCED_COLUMN_ID = @ID_COLUNA))); " &
+                "SELECT @SQL = @SQL + CASE WHEN I.IS_PRIMARY_KEY = 1 OR I.IS_UNIQUE_CONSTRAINT = 1 THEN N'ALTER TABLE ' + QUOTENAME(@TABELA) + N' DROP CONSTRAINT ' + QUOTENAME(I.NAME) ELSE N'DROP INDEX ' + QUOTENAME(I.NAME) + N' ON ' + QUOTENAME(@TABELA) END + N'; ' FROM SYS.INDEXES I " &
+                "WHERE I.OBJECT_ID = @ID_TABELA AND EXISTS (SELECT 1 FROM SYS.INDEX_COLUMNS IC WHERE IC.OBJECT_ID = I.OBJECT_ID AND IC.INDEX_ID = I.INDEX_ID AND IC.COLUMN_ID = @ID_COLUNA); " &
+                "SET @SQL = @SQL + N'ALTER TABLE ' + QUOTENAME(@TABELA) + N' DROP COLUMN ' + QUOTENAME(@COLUNA); " &
+                "EXEC SP_EXECUTESQL @SQL END", Tabela, Coluna)
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, False)
+        End Try
+    End Sub
+
+    ''' <summary>Drops the primary key of Tabela over Colunas, a quoted IN list such as "'CD_ID'".</summary>
+    Public Sub Excluir_PK(ByVal Tabela As String, ByVal Colunas As String)
+        Try
+            Executar_Comando(CnBanco, "DECLARE @TABELA SYSNAME = ?, @PK SYSNAME; " &
+                "SELECT @PK = I.NAME FROM SYS.INDEXES I JOIN SYS.INDEX_COLUMNS IC ON IC.OBJECT_ID = I.OBJECT_ID AND IC.INDEX_ID = I.INDEX_ID " &
+                "JOIN SYS.COLUMNS C ON C.OBJECT_ID = IC.OBJECT_ID AND C.COLUMN_ID = IC.COLUMN_ID " &
+                "WHERE I.OBJECT_ID = OBJECT_ID(@TABELA) AND I.IS_PRIMARY_KEY = 1 AND C.NAME IN (" & Colunas & "); " &
+                "IF @PK IS NOT NULL EXEC ('ALTER TABLE ' + QUOTENAME(@TABELA) + ' DROP CONSTRAINT ' + QUOTENAME(@PK))", Tabela)
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, False)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' True when the column of the target database (CnBanco_Log for X_Log, else Conexao or
+    ''' CnBanco) already has Tipo, Nulo and Default, or does not exist. Otherwise its default
+    ''' constraint is dropped so the caller can alter the column, and Constraint hands back the
+    ''' name the caller re-adds the default under (empty when there is no default to add).
+    ''' </summary>
+    Public Function Get_Tipo_Dados_Coluna_Tabela_Local(ByVal Tipo As String, ByVal Nulo As String, ByVal Default_Coluna As String, ByVal Tabela As String, ByVal Coluna As String, ByRef Constraint As String, ByVal X_Log As Boolean, ByVal Conexao As ADODB.Connection) As Boolean
+        Try
+            Dim Cn As ADODB.Connection = If(X_Log, CnBanco_Log, If(Conexao, CnBanco))
+            Dim Rst As ADODB.Recordset = Executar_Comando(Cn, "SELECT C.DATA_TYPE, C.CHARACTER_MAXIMUM_LENGTH, C.NUMERIC_PRECISION, C.NUMERIC_SCALE, " &
+                "CASE WHEN C.IS_NULLABLE = 'NO' THEN 'NOT NULL' ELSE 'NULL' END AS IS_NULLABLE, C.COLUMN_DEFAULT, DC.NAME AS NOME_CONSTRAINT " &
+                "FROM INFORMATION_SCHEMA.COLUMNS C LEFT JOIN SYS.DEFAULT_CONSTRAINTS DC ON DC.PARENT_OBJECT_ID = OBJECT_ID(C.TABLE_NAME) " &
+                "AND DC.PARENT_COLUMN_ID = COLUMNPROPERTY(OBJECT_ID(C.TABLE_NAME), C.COLUMN_NAME, 'COLUMNID') " &
+                "WHERE C.TABLE_NAME = ? AND C.COLUMN_NAME = ?", Tabela, Coluna)
+
+            If Rst.RecordCount <= 0 Then
+                Return True
+            End If
+
+            Dim Tipo_Local As String = Rst.Fields("DATA_TYPE").Value
+            Select Case Tipo_Local
+                Case "varchar", "char"
+                    Tipo_Local = Tipo_Local & "(" & IIf(Rst.Fields("CHARACTER_MAXIMUM_LENGTH").Value > 0, Rst.Fields("CHARACTER_MAXIMUM_LENGTH").Value, "MAX") & ")"
+                Case "varbinary"
+                    Tipo_Local = Tipo_Local & "(MAX)"
+                Case "decimal", "numeric"
+                    Tipo_Local = Tipo_Local & "(" & Rst.Fields("NUMERIC_PRECISION").Value & ", " & Rst.Fields("NUMERIC_SCALE").Value & ")"
+            End Select
+            Dim Default_Local As String = Rst.Fields("COLUMN_DEFAULT").Value & ""
+            Dim Constraint_Local As String = Rst.Fields("NOME_CONSTRAINT").Value & ""
+
+            If String.Equals(Tipo_Local, Trim(Replace(Tipo, "IDENTITY(1,1)", "")), StringComparison.OrdinalIgnoreCase) AndAlso
+               String.Equals(Rst.Fields("IS_NULLABLE").Value, Nulo, StringComparison.OrdinalIgnoreCase) AndAlso
+               Default_Local = Default_Coluna Then
+                Return True
+            End If
+
+            If Constraint_Local <> "" Then
+                Cn.Execute("ALTER TABLE [dbo].[" & Replace(Tabela, "]", "]]") & "] DROP CONSTRAINT [" & Replace(Constraint_Local, "]", "]]") & "]")
+            End If
+            Constraint = If(Trim(Default_Coluna) = "", "", If(Constraint_Local <> "", Constraint_Local, "DF_" & Tabela & "_" & Coluna))
+            Return False
+
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, False)
+            Return True
+        End Try
+    End Function
+
     Public Function Busca_Campo_Tabela(ByVal Chave As String, ByVal Tabela As String, ByVal Filtro As String, Optional ByVal Conexao As ADODB.Connection = Nothing) As String
 
         Dim Rst_Ident As ADODB.Recordset

@@ -6,9 +6,9 @@ Imports System.Windows.Forms.VisualStyles.VisualStyleElement.ProgressBar
 Imports System.Runtime.InteropServices
 Imports System.Xml
 Imports Ninject
-Imports Questor.Empresarial
-Imports Questor.Empresarial.Negocios
-Imports Questor.Empresarial.Repositorio.ServerApp
+Imports Mivorio.Empresarial
+Imports Mivorio.Empresarial.Negocios
+Imports Mivorio.Empresarial.Repositorio
 Partial Public Class frm_Principal
     Inherits Form
 #Region "Variaveis"
@@ -35,14 +35,14 @@ Partial Public Class frm_Principal
                     Variaveis.Url_Remota = ConfigPadrao.ChildNodes.Item(0).InnerText
                     ' An address containing the legacy path is replaced by the central download
                     ' address and saved back to the file, so this happens only once.
-                    If Variaveis.Url_Remota.ToLower.Contains("http://www.updates-legacy.example/questorempresarial") Then
-                        Variaveis.Url_Remota = "http://www.downloads-central.example/download/windows/QuestorEmp/"
+                    If Variaveis.Url_Remota.ToLower.Contains("http://www.updates-legacy.example/mivorioempresarial") Then
+                        Variaveis.Url_Remota = "http://www.downloads-central.example/download/windows/MivorioEmp/"
                         ConfigPadrao.ChildNodes.Item(0).InnerText = Variaveis.Url_Remota
                         document.Save(Caminho)
                     End If
 
                     Variaveis.Url_Rede_Local = Variaveis.Url_Remota
-                    Variaveis.Diretorio_nQuestor = ConfigPadrao.ChildNodes.Item(1).InnerText
+                    Variaveis.Diretorio_nMivorio = ConfigPadrao.ChildNodes.Item(1).InnerText
                     Variaveis.Diretorio_Backup = ConfigPadrao.ChildNodes.Item(2).InnerText
                     Variaveis.Diretorio_Versoes = ConfigPadrao.ChildNodes.Item(4).InnerText
                     Try
@@ -65,8 +65,8 @@ Partial Public Class frm_Principal
                     If ConfigPadrao.ChildNodes.Count >= 6 Then
 
                         Variaveis.Url_Rede_Local = ConfigPadrao.ChildNodes.Item(5).InnerText
-                        If Variaveis.Url_Rede_Local.ToLower.Contains("http://www.updates-legacy.example/questorempresarial") Then
-                            Variaveis.Url_Rede_Local = "http://www.downloads-central.example/download/windows/QuestorEmp/"
+                        If Variaveis.Url_Rede_Local.ToLower.Contains("http://www.updates-legacy.example/mivorioempresarial") Then
+                            Variaveis.Url_Rede_Local = "http://www.downloads-central.example/download/windows/MivorioEmp/"
                             ConfigPadrao.ChildNodes.Item(5).InnerText = Variaveis.Url_Rede_Local
                             document.Save(Caminho)
                         End If
@@ -78,7 +78,7 @@ Partial Public Class frm_Principal
 
                         ' This uses the remote address before "/versoes/" is appended to it
                         ' further down, so these steps must stay in this order.
-                        If Variaveis.Url_Rede_Local.Contains("http://www.downloads-central.example/download/windows/QuestorEmp/") Then
+                        If Variaveis.Url_Rede_Local.Contains("http://www.downloads-central.example/download/windows/MivorioEmp/") Then
                             Variaveis.Url_Rede_Local = Variaveis.Url_Remota & "/versoes/"
                         End If
                         ' A trailing separator of the style the address already uses is added,
@@ -112,7 +112,6 @@ Partial Public Class frm_Principal
 
     End Sub
 
-    Dim WC As New System.Net.WebClient
     ''' <summary>
     ''' Keeps only the digits, e.g. "12.345/67-8" becomes "12345678". An empty string gives an empty
     ''' string, and Nothing throws on Length.
@@ -380,7 +379,7 @@ Partial Public Class frm_Principal
     End Sub
 
     Private Sub AtualizarGrupoTributacaoIcms()
-        Dim repositorioBase As New Questor.Empresarial.Repositorio.RepositorioBase(Conexao.GetConnectionString, Questor.Empresarial.DBO.Enumeradoes.TipoBanco.SQLServer)
+        Dim repositorioBase As New Mivorio.Empresarial.Repositorio.RepositorioBase(Conexao.GetConnectionString, Mivorio.Empresarial.DBO.Enumeradoes.TipoBanco.SqlServer)
         ' The year comes from the local clock. A found row returns the year itself, which is never
         ' 0, so the insert runs at most once per year.
         Dim query As String = $"SELECT NR_ANO_EMISSAO FROM TBL_GRUPO_TRIBUTACAO_ICMS_UF_DESTINATARIO WHERE NR_ANO_EMISSAO = {DateTime.Now.Year}"
@@ -395,7 +394,7 @@ Partial Public Class frm_Principal
 
     Private Function BuscarNomeBaseConexao() As String
         Dim xmlDoc As New XmlDocument
-        xmlDoc.Load(Variaveis.Diretorio_nQuestor & "\conexao.xml")
+        xmlDoc.Load(Variaveis.Diretorio_nMivorio & "\conexao.xml")
         ' The tag name must match the file exactly, including the "conection_" spelling. Only the
         ' first matching element is used, and "" is returned when none exists.
         Dim Nome_Arq_Conexao As XmlNodeList = xmlDoc.GetElementsByTagName(("conection_" & cmb_Conexao.SelectedItem))
@@ -408,8 +407,8 @@ Partial Public Class frm_Principal
     Private Sub VerificarVersaoDllAtualizacaoBanco()
         ' FileVersionInfo throws when either file is missing. The exe compared is the one in the
         ' system folder, not necessarily the running one.
-        Dim versaoDllAtualizarSistema As String = FileVersionInfo.GetVersionInfo(Variaveis.Diretorio_nQuestor & "\Questor.Empresarial.UpdateDB.dll").FileVersion
-        Dim versaoLocal As String = FileVersionInfo.GetVersionInfo(Variaveis.Diretorio_nQuestor & "\nAtualizador.exe").FileVersion
+        Dim versaoDllAtualizarSistema As String = FileVersionInfo.GetVersionInfo(Variaveis.Diretorio_nMivorio & "\Mivorio.Empresarial.UpdateDB.dll").FileVersion
+        Dim versaoLocal As String = FileVersionInfo.GetVersionInfo(Variaveis.Diretorio_nMivorio & "\nAtualizador.exe").FileVersion
 
         If versaoDllAtualizarSistema <> versaoLocal Then
             BaixarArquivosAtualizacao()
@@ -472,8 +471,8 @@ Partial Public Class frm_Principal
 
             If X_Atualizar_Via_BD = False Then
 
-                If IO.File.Exists(Variaveis.Diretorio_nQuestor & "\_cfg.nia_update.XML") Then
-                    System.IO.File.Delete(Variaveis.Diretorio_nQuestor & "\_cfg.nia_update.XML")
+                If IO.File.Exists(Variaveis.Diretorio_nMivorio & "\_cfg.nia_update.XML") Then
+                    System.IO.File.Delete(Variaveis.Diretorio_nMivorio & "\_cfg.nia_update.XML")
                 End If
 
                 If Not System.IO.Directory.Exists(Variaveis.Diretorio_Backup) Then
@@ -520,8 +519,8 @@ Partial Public Class frm_Principal
 
                 ' The previous executable version is captured before any file is replaced. If the
                 ' exe is absent, the earlier value is kept.
-                If System.IO.File.Exists(Variaveis.Diretorio_nQuestor & "\nQuestorEmpresarial.exe") Then
-                    Variaveis.Ds_Versao_Anterior_Principal_EXE = FileVersionInfo.GetVersionInfo(Variaveis.Diretorio_nQuestor & "\nQuestorEmpresarial.exe").FileVersion
+                If System.IO.File.Exists(Variaveis.Diretorio_nMivorio & "\nMivorioEmpresarial.exe") Then
+                    Variaveis.Ds_Versao_Anterior_Principal_EXE = FileVersionInfo.GetVersionInfo(Variaveis.Diretorio_nMivorio & "\nMivorioEmpresarial.exe").FileVersion
                 End If
 
                 If Variaveis.X_Teste = True And Variaveis.NovaVersao = False Then

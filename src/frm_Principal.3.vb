@@ -3,8 +3,6 @@ Imports System.IO
 Partial Public Class frm_Principal
     Inherits System.Windows.Forms.Form
 
-    Private Property WC As System.Net.WebClient
-
     Private Sub Configura_Grids()
         Try
             dgv_Arquivos.AutoGenerateColumns = False
@@ -316,7 +314,7 @@ Partial Public Class frm_Principal
                 Else
                     Variaveis.Url_Remota = Variaveis.Url_Rede_Local
                 End If
-            ElseIf Variaveis.Origem_Versoes = TOrigem.Matriz AndAlso Not Variaveis.Url_Remota.Contains("/Versao") Then
+            ElseIf Variaveis.Origem_Versoes = OrigemVersaoEnum.OficialProducao AndAlso Not Variaveis.Url_Remota.Contains("/Versao") Then
                 Variaveis.Url_Remota = Variaveis.Url_Remota & cmb_Versoes.Text & "/"
             End If
 

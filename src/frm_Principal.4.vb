@@ -85,9 +85,9 @@ Partial Public Class frm_Principal
             Return False
         End If
 
-        If versaoCliente.r > versaoAtualizador.r Then
+        If versaoCliente.VersaoInicio > versaoAtualizador.VersaoInicio Then
             Return False
-        ElseIf versaoCliente.r < versaoAtualizador.r Then
+        ElseIf versaoCliente.VersaoInicio < versaoAtualizador.VersaoInicio Then
             Return True
         End If
 
@@ -115,7 +115,7 @@ Partial Public Class frm_Principal
 
                 If pontosProcessados = 2 Then
 
-                    versaoAtual.r = CInt(restante)
+                    versaoAtual.VersaoInicio = CInt(restante)
                     restante = String.Empty
 
                 End If
@@ -419,19 +419,19 @@ Partial Public Class frm_Principal
 
             dgv_Arquivos.Rows(Nr_Atualizacao_Atual).DefaultCellStyle.BackColor = Cor_Concluido
 
-            If Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Backup = TBackup.Arquivo Then
+            If Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Backup = Tipos.TBackup.Arquivo Then
 
                 Backup_Arquivos()
 
             End If
 
-            If Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Backup = TBackup.Diretorio Then
+            If Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Backup = Tipos.TBackup.Diretorio Then
 
                 Backup_Diretorio()
 
             End If
 
-            If Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Backup = TBackup.Pasta Then
+            If Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Backup = Tipos.TBackup.Pasta Then
 
                 Backup_Pasta()
 

@@ -35,20 +35,20 @@ Partial Public Class frm_Principal
                                     clb_Opcoes.SetItemChecked(i, Variaveis.Configuracoes.Atualizar_Base_Dados)
                                 End If
 
-                                If (clb_Opcoes.Items.Item(i).ToString() = "Questor Empresarial") Then
-                                    clb_Opcoes.SetItemChecked(i, Variaveis.Configuracoes.Questor_Empresarial)
+                                If (clb_Opcoes.Items.Item(i).ToString() = "Mivorio Empresarial") Then
+                                    clb_Opcoes.SetItemChecked(i, Variaveis.Configuracoes.Mivorio_Empresarial)
                                 End If
 
-                                If (clb_Opcoes.Items.Item(i).ToString() = "Questor Empresarial - Cereais") Then
-                                    clb_Opcoes.SetItemChecked(i, Variaveis.Configuracoes.Questor_Empresarial_Cereais)
+                                If (clb_Opcoes.Items.Item(i).ToString() = "Mivorio Empresarial - Cereais") Then
+                                    clb_Opcoes.SetItemChecked(i, Variaveis.Configuracoes.Mivorio_Empresarial_Cereais)
                                 End If
 
-                                If (clb_Opcoes.Items.Item(i).ToString() = "Questor Empresarial - CTe") Then
-                                    clb_Opcoes.SetItemChecked(i, Variaveis.Configuracoes.Questor_Empresarial_CTe)
+                                If (clb_Opcoes.Items.Item(i).ToString() = "Mivorio Empresarial - CTe") Then
+                                    clb_Opcoes.SetItemChecked(i, Variaveis.Configuracoes.Mivorio_Empresarial_CTe)
                                 End If
 
-                                If (clb_Opcoes.Items.Item(i).ToString() = "Questor Empresarial - PDV") Then
-                                    clb_Opcoes.SetItemChecked(i, Variaveis.Configuracoes.Questor_Empresarial_PDV)
+                                If (clb_Opcoes.Items.Item(i).ToString() = "Mivorio Empresarial - PDV") Then
+                                    clb_Opcoes.SetItemChecked(i, Variaveis.Configuracoes.Mivorio_Empresarial_PDV)
                                 End If
 
                                 If (clb_Opcoes.Items.Item(i).ToString() = "Relatórios - Gráfico") Then
@@ -67,15 +67,15 @@ Partial Public Class frm_Principal
                                     clb_Opcoes.SetItemChecked(i, Variaveis.Configuracoes.Schemas_XSD)
                                 End If
 
-                                If (clb_Opcoes.Items.Item(i).ToString() = "PDV StandAlone Server") Then
+                                If (clb_Opcoes.Items.Item(i).ToString() = "PDV Standalone Server") Then
                                     clb_Opcoes.SetItemChecked(i, Variaveis.Configuracoes.pdvStandAloneServer)
                                 End If
 
-                                If (clb_Opcoes.Items.Item(i).ToString() = "PDV StandAlone Client") Then
+                                If (clb_Opcoes.Items.Item(i).ToString() = "PDV Standalone Client") Then
                                     clb_Opcoes.SetItemChecked(i, Variaveis.Configuracoes.pdvStandAlondeClient)
                                 End If
 
-                                If (clb_Opcoes.Items.Item(i).ToString() = "API Questor Empresarial") Then
+                                If (clb_Opcoes.Items.Item(i).ToString() = "API Mivorio Empresarial") Then
                                     clb_Opcoes.SetItemChecked(i, Variaveis.Configuracoes.apiEmpresarial)
                                 End If
                             Next
@@ -140,7 +140,7 @@ Partial Public Class frm_Principal
             msg.Body += vbNewLine & "Nome PC: " & Nome_PC & vbNewLine
             msg.Body += vbNewLine & "Nome Usuário PC: " & Nome_Usuario_PC & vbNewLine
             msg.Body += vbNewLine & "Versão SQL: " & Versao_SQL & vbNewLine
-            msg.Body += vbNewLine & "Software - Questor Empresarial." & vbLf & "Fone (00)5555-0100"
+            msg.Body += vbNewLine & "Software - Mivorio Empresarial." & vbLf & "Fone (00)5555-0100"
             msg.Subject = "DETALHES ATUALIZAÇÃO"
 
             ' Each attachment is added only if its file exists. A missing file is simply left out

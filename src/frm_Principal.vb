@@ -9,7 +9,7 @@ Imports ADODB
 Partial Public Class frm_Principal
     Inherits System.Windows.Forms.Form
 
-    Private WithEvents WC As System.Net.WebClient
+    Private WithEvents WC As New System.Net.WebClient
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer

@@ -1,0 +1,167 @@
+' Stand-ins for the maker's Mivorio.Empresarial libraries (not served anywhere): only the members
+' the updater calls, written from its callers. Queries go to SQL Server through
+' System.Data.SqlClient; the context is a real linq2db DataConnection and the IoC kernel a real
+' Ninject kernel. The application server (nServerApp) is another program: its control service
+' only asks the nServerApp processes of this machine to close and tells whether one still runs.
+Imports System.Data.SqlClient
+Imports LinqToDB
+Imports LinqToDB.Data
+Imports Ninject
+
+Namespace Mivorio.Empresarial.DBO.Enumeradoes
+    Public Enum TipoBanco
+        SqlServer
+    End Enum
+End Namespace
+
+Namespace Mivorio.Empresarial.BD
+    Public Class BancoContexto
+        Inherits DataConnection
+
+        Public Sub New(opcoes As DataOptions)
+            MyBase.New(opcoes)
+        End Sub
+    End Class
+End Namespace
+
+Namespace Mivorio.Empresarial.Repositorio
+    Public Class RepositorioBase
+        Private ReadOnly _connectionString As String
+
+        Public Sub New(connectionString As String, tipoBanco As DBO.Enumeradoes.TipoBanco)
+            _connectionString = connectionString
+        End Sub
+
+        ''' <summary>The first column of the first row, or T's default when there is none.</summary>
+        Public Function BuscarPorQuery(Of T)(sql As String) As T
+            Dim lista As List(Of T) = BuscarTodosPorQuery(Of T)(sql)
+            Return If(lista.Count > 0, lista(0), Nothing)
+        End Function
+
+        ''' <summary>The first column of every row.</summary>
+        Public Function BuscarTodosPorQuery(Of T)(sql As String) As List(Of T)
+            Dim lista As New List(Of T)
+            Using conexao As New SqlConnection(_connectionString), comando As New SqlCommand(sql, conexao)
+                conexao.Open()
+                Using leitor As SqlDataReader = comando.ExecuteReader()
+                    While leitor.Read()
+                        lista.Add(If(leitor.IsDBNull(0), Nothing, CType(leitor.GetValue(0), T)))
+                    End While
+                End Using
+            End Using
+            Return lista
+        End Function
+
+        Public Sub Inserir(sql As String)
+            ExecutarComando(sql)
+        End Sub
+
+        Public Sub ExecutarComando(sql As String)
+            Using conexao As New SqlConnection(_connectionString), comando As New SqlCommand(sql, conexao)
+                conexao.Open()
+                comando.ExecuteNonQuery()
+            End Using
+        End Sub
+    End Class
+End Namespace
+
+Namespace Mivorio.Empresarial.Negocios
+    Public Class IoC
+        Public Shared ReadOnly Property Kernel As IKernel = New StandardKernel()
+    End Class
+
+    ''' <summary>Compares the version the updater read with the one the application server records.</summary>
+    Public Class BuscarServerAppServico
+        Private ReadOnly _contexto As BD.BancoContexto
+        Private _versaoEsperada As String
+
+        Public Sub New(contexto As BD.BancoContexto)
+            _contexto = contexto
+        End Sub
+
+        ''' <summary>True when DS_VERSAO of TBL_CONFIGURACOES_SERVER_APP is a version of the same
+        ''' base (major and minor) as versao; a test application accepts any version.</summary>
+        Public Function VersaoEstaConsistente(versao As String, itAplicacaoTeste As Boolean) As Boolean
+            _versaoEsperada = versao
+            Dim gravada As Version = Nothing
+            If Not Version.TryParse(_contexto.Execute(Of String)("SELECT TOP 1 DS_VERSAO FROM TBL_CONFIGURACOES_SERVER_APP"), gravada) Then Return False
+            If itAplicacaoTeste Then Return True
+            Dim esperada As Version = Nothing
+            Return Version.TryParse(versao, esperada) AndAlso gravada.Major = esperada.Major AndAlso gravada.Minor = esperada.Minor
+        End Function
+
+        ''' <summary>Records the version last checked as the application server's version.</summary>
+        Public Sub CorrigirVersao()
+            _contexto.Execute("UPDATE TBL_CONFIGURACOES_SERVER_APP SET DS_VERSAO = @versao", New DataParameter("versao", _versaoEsperada))
+        End Sub
+    End Class
+
+    Public Class ControleServerAppAtualizacaoServico
+        Private Const NomeProcesso As String = "nServerApp"
+        Private ReadOnly _repositorio As Repositorio.RepositorioBase
+
+        Public Sub New(repositorio As Repositorio.RepositorioBase)
+            _repositorio = repositorio
+        End Sub
+
+        Public Sub SolicitarFechamentoApp()
+            For Each processo As Process In Process.GetProcessesByName(NomeProcesso)
+                processo.CloseMainWindow()
+            Next
+        End Sub
+
+        Public Function VerificarExistenciaApp() As Boolean
+            Return Process.GetProcessesByName(NomeProcesso).Length > 0
+        End Function
+    End Class
+End Namespace
+
+Namespace Mivorio.Empresarial.UpdateDB.Services
+    ''' <summary>Runs the SQL scripts an update brings, in name order, each split into batches on
+    ''' its GO lines, and reports progress, failures and the end through its events.</summary>
+    Public Class Update
+        Public Event PercentualAlterado(percentual As Integer)
+        Public Event Erro(mensagem As String)
+        Public Event Concluido()
+
+        Private ReadOnly _connectionString As String
+
+        Public Sub New(connectionString As String)
+            _connectionString = connectionString
+        End Sub
+
+        ''' <summary>Each part padded to two digits: "1.2.19.13" gives "01021913", and "1_2_19_13"
+        ''' gives "01.02.19.13".</summary>
+        Public Shared Function RetornarVersaoCorrigida(versao As String) As String
+            Dim separador As Char = If(versao.Contains("_"), "_"c, "."c)
+            Dim partes As String() = versao.Split(separador).Select(Function(p) p.Trim().PadLeft(2, "0"c)).ToArray()
+            Return String.Join(If(separador = "_"c, ".", ""), partes)
+        End Function
+
+        ''' <summary>Returns the failures, one text per failed batch.</summary>
+        Public Function ExecutarScripts(pastaScripts As String) As List(Of String)
+            Dim falhas As New List(Of String)
+            Dim scripts As String() = IO.Directory.GetFiles(pastaScripts, "*.sql").OrderBy(Function(s) s, StringComparer.OrdinalIgnoreCase).ToArray()
+            Using conexao As New SqlConnection(_connectionString)
+                conexao.Open()
+                For i As Integer = 0 To scripts.Length - 1
+                    For Each lote As String In Text.RegularExpressions.Regex.Split(IO.File.ReadAllText(scripts(i)), "^\s*GO\s*$", Text.RegularExpressions.RegexOptions.Multiline Or Text.RegularExpressions.RegexOptions.IgnoreCase)
+                        If lote.Trim() = "" Then Continue For
+                        Try
+                            Using comando As New SqlCommand(lote, conexao) With {.CommandTimeout = 0}
+                                comando.ExecuteNonQuery()
+                            End Using
+                        Catch ex As SqlException
+                            Dim falha As String = IO.Path.GetFileName(scripts(i)) & ": " & ex.Message
+                            falhas.Add(falha)
+                            RaiseEvent Erro(falha)
+                        End Try
+                    Next
+                    RaiseEvent PercentualAlterado(CInt((i + 1) * 100 / scripts.Length))
+                Next
+            End Using
+            RaiseEvent Concluido()
+            Return falhas
+        End Function
+    End Class
+End Namespace
