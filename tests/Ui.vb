@@ -1,0 +1,57 @@
+Imports System.Collections.Concurrent
+Imports System.Threading
+
+''' <summary>
+''' Runs the tests' work on one UI thread, as the program runs, and answers the message boxes the
+''' code shows: a timer on that thread presses the button of Resposta (or the first one) and keeps
+''' the text of each box in Mensagens.
+''' </summary>
+Friend Module Ui
+    Private ReadOnly Fila As New BlockingCollection(Of Action)
+    Public ReadOnly Mensagens As New List(Of String)
+    Public Resposta As DialogResult = DialogResult.OK
+
+    Sub New()
+        Dim Linha As New Thread(
+            Sub()
+                Dim Relogio As New Windows.Forms.Timer With {.Interval = 100}
+                AddHandler Relogio.Tick, AddressOf Responder
+                Relogio.Start()
+                For Each Acao As Action In Fila.GetConsumingEnumerable()
+                    Acao()
+                Next
+            End Sub)
+        Linha.SetApartmentState(ApartmentState.STA)
+        Linha.IsBackground = True
+        Linha.Start()
+    End Sub
+
+    ''' <summary>Runs Acao on the UI thread and waits for it; its exception is thrown here.</summary>
+    Public Sub Executar(Acao As Action)
+        Dim Erro As Exception = Nothing
+        Using Fim As New ManualResetEventSlim()
+            Fila.Add(Sub()
+                         Try
+                             Acao()
+                         Catch ex As Exception
+                             Erro = ex
+                         Finally
+                             Fim.Set()
+                         End Try
+                     End Sub)
+            Fim.Wait()
+        End Using
+        If Erro IsNot Nothing Then Throw New Exception(Erro.Message, Erro)
+    End Sub
+
+    Private Sub Responder(sender As Object, e As EventArgs)
+        For Each Caixa As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If Not Caixa.GetType().Name.Contains("MessageBox") Then Continue For
+            Dim Texto = Caixa.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Mensagens.Add(If(Texto Is Nothing, Caixa.Text, CStr(Texto.GetValue(Caixa))))
+            Dim Botoes = Caixa.Controls.OfType(Of Button)().ToList()
+            Dim Botao = If(Botoes.FirstOrDefault(Function(b) b.Text.Replace("&", "") = Resposta.ToString()), Botoes.FirstOrDefault())
+            If Botao IsNot Nothing Then Botao.PerformClick() Else Caixa.Close()
+        Next
+    End Sub
+End Module
