@@ -53,23 +53,21 @@ Module Database_Atualizacao
     ''' <summary>
     ''' Backs the main database up into the backup folder, under the database's version and the
     ''' server's date, as Backup_Arquivos names its folders: Backup\1.2.0.0\15122026203735\Banco.bak.
+    ''' A failure is not caught here: it ends the update in ExecutarAtualizacao, so the structure
+    ''' is never changed without a backup.
     ''' </summary>
     Public Sub Backup_Database()
-        Try
-            frm_Principal.st_Status.Text = "Aguarde... Realizando Backup do Banco de Dados."
-            Application.DoEvents()
+        frm_Principal.st_Status.Text = "Aguarde... Realizando Backup do Banco de Dados."
+        Application.DoEvents()
 
-            Dim Pasta As String = Diretorio_Backup & "\" & Ds_Versao_Atual_Database & "\" & Dt_Atual_Servidor
-            If Not Directory.Exists(Pasta) Then
-                Directory.CreateDirectory(Pasta)
-            End If
+        Dim Pasta As String = Diretorio_Backup & "\" & Ds_Versao_Atual_Database & "\" & Dt_Atual_Servidor
+        If Not Directory.Exists(Pasta) Then
+            Directory.CreateDirectory(Pasta)
+        End If
 
-            Executar_Comando(CnBanco, "DECLARE @BANCO SYSNAME = ?, @ARQUIVO NVARCHAR(4000) = ?; BACKUP DATABASE @BANCO TO DISK = @ARQUIVO WITH INIT", CnBanco.DefaultDatabase, Pasta & "\" & CnBanco.DefaultDatabase & ".bak")
+        Executar_Comando(CnBanco, "DECLARE @BANCO SYSNAME = ?, @ARQUIVO NVARCHAR(4000) = ?; BACKUP DATABASE @BANCO TO DISK = @ARQUIVO WITH INIT", CnBanco.DefaultDatabase, Pasta & "\" & CnBanco.DefaultDatabase & ".bak")
 
-            frm_Principal.st_Status.Text = "Pronto."
-        Catch ex As Exception
-            Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name)
-        End Try
+        frm_Principal.st_Status.Text = "Pronto."
     End Sub
 
     ''' <summary>

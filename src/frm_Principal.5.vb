@@ -429,7 +429,7 @@ Partial Public Class frm_Principal
                 If clb_Opcoes.Items(iIndex).ToString = "PDV Standalone Client" Then
                     Configuracoes.pdvStandAlondeClient = clb_Opcoes.GetItemChecked(iIndex)
                 End If
-                If clb_Opcoes.Items(iIndex).ToString = "API Mivorio Empresarial" Then
+                If clb_Opcoes.Items(iIndex).ToString = "Interface de Dados Mivorio" Then
                     Configuracoes.apiEmpresarial = clb_Opcoes.GetItemChecked(iIndex)
                 End If
             Next

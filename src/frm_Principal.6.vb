@@ -75,7 +75,7 @@ Partial Public Class frm_Principal
                                     clb_Opcoes.SetItemChecked(i, Variaveis.Configuracoes.pdvStandAlondeClient)
                                 End If
 
-                                If (clb_Opcoes.Items.Item(i).ToString() = "API Mivorio Empresarial") Then
+                                If (clb_Opcoes.Items.Item(i).ToString() = "Interface de Dados Mivorio") Then
                                     clb_Opcoes.SetItemChecked(i, Variaveis.Configuracoes.apiEmpresarial)
                                 End If
                             Next

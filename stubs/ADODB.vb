@@ -58,7 +58,7 @@ Namespace ADODB
 
         Public ReadOnly Property DefaultDatabase As String
             Get
-                Return _conexao.Database
+                Return If(_conexao Is Nothing, "", _conexao.Database)
             End Get
         End Property
 
@@ -142,7 +142,13 @@ Namespace ADODB
 
         Public Property ActiveConnection As Connection
         Public Property CursorLocation As CursorLocationEnum = CursorLocationEnum.adUseServer
-        Public Property State As Integer = ObjectStateEnum.adStateClosed
+        Private _estado As Integer = ObjectStateEnum.adStateClosed
+
+        Public ReadOnly Property State As Integer
+            Get
+                Return _estado
+            End Get
+        End Property
 
         Public Sub Open(Source As Object, Optional ActiveConnection As Object = Nothing, Optional CursorType As CursorTypeEnum = CursorTypeEnum.adOpenUnspecified, Optional LockType As LockTypeEnum = LockTypeEnum.adLockUnspecified, Optional Options As Integer = -1)
             If ActiveConnection IsNot Nothing Then Me.ActiveConnection = ActiveConnection
@@ -157,7 +163,7 @@ Namespace ADODB
             _visao = New DataView(Tabela)
             _posicao = 0
             _linhaNova = Nothing
-            State = ObjectStateEnum.adStateOpen
+            _estado = ObjectStateEnum.adStateOpen
         End Sub
 
         Public Sub Close()
@@ -165,7 +171,7 @@ Namespace ADODB
             Tabela = Nothing
             _visao = Nothing
             _adaptador = Nothing
-            State = ObjectStateEnum.adStateClosed
+            _estado = ObjectStateEnum.adStateClosed
         End Sub
 
         Public ReadOnly Property Fields As Fields

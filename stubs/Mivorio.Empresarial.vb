@@ -1,5 +1,5 @@
-' Stand-ins for the maker's Mivorio.Empresarial libraries (not served anywhere): only the members
-' the updater calls, written from its callers. Queries go to SQL Server through
+' Stand-ins for the maker's Mivorio.Empresarial libraries (not served anywhere; UpdateDB/ holds
+' the update library): only the members the updater calls, written from its callers. Queries go to SQL Server through
 ' System.Data.SqlClient; the context is a real linq2db DataConnection and the IoC kernel a real
 ' Ninject kernel. The application server (nServerApp) is another program: its control service
 ' only asks the nServerApp processes of this machine to close and tells whether one still runs.
@@ -112,56 +112,6 @@ Namespace Mivorio.Empresarial.Negocios
 
         Public Function VerificarExistenciaApp() As Boolean
             Return Process.GetProcessesByName(NomeProcesso).Length > 0
-        End Function
-    End Class
-End Namespace
-
-Namespace Mivorio.Empresarial.UpdateDB.Services
-    ''' <summary>Runs the SQL scripts an update brings, in name order, each split into batches on
-    ''' its GO lines, and reports progress, failures and the end through its events.</summary>
-    Public Class Update
-        Public Event PercentualAlterado(percentual As Integer)
-        Public Event Erro(mensagem As String)
-        Public Event Concluido()
-
-        Private ReadOnly _connectionString As String
-
-        Public Sub New(connectionString As String)
-            _connectionString = connectionString
-        End Sub
-
-        ''' <summary>Each part padded to two digits: "1.2.19.13" gives "01021913", and "1_2_19_13"
-        ''' gives "01.02.19.13".</summary>
-        Public Shared Function RetornarVersaoCorrigida(versao As String) As String
-            Dim separador As Char = If(versao.Contains("_"), "_"c, "."c)
-            Dim partes As String() = versao.Split(separador).Select(Function(p) p.Trim().PadLeft(2, "0"c)).ToArray()
-            Return String.Join(If(separador = "_"c, ".", ""), partes)
-        End Function
-
-        ''' <summary>Returns the failures, one text per failed batch.</summary>
-        Public Function ExecutarScripts(pastaScripts As String) As List(Of String)
-            Dim falhas As New List(Of String)
-            Dim scripts As String() = IO.Directory.GetFiles(pastaScripts, "*.sql").OrderBy(Function(s) s, StringComparer.OrdinalIgnoreCase).ToArray()
-            Using conexao As New SqlConnection(_connectionString)
-                conexao.Open()
-                For i As Integer = 0 To scripts.Length - 1
-                    For Each lote As String In Text.RegularExpressions.Regex.Split(IO.File.ReadAllText(scripts(i)), "^\s*GO\s*$", Text.RegularExpressions.RegexOptions.Multiline Or Text.RegularExpressions.RegexOptions.IgnoreCase)
-                        If lote.Trim() = "" Then Continue For
-                        Try
-                            Using comando As New SqlCommand(lote, conexao) With {.CommandTimeout = 0}
-                                comando.ExecuteNonQuery()
-                            End Using
-                        Catch ex As SqlException
-                            Dim falha As String = IO.Path.GetFileName(scripts(i)) & ": " & ex.Message
-                            falhas.Add(falha)
-                            RaiseEvent Erro(falha)
-                        End Try
-                    Next
-                    RaiseEvent PercentualAlterado(CInt((i + 1) * 100 / scripts.Length))
-                Next
-            End Using
-            RaiseEvent Concluido()
-            Return falhas
         End Function
     End Class
 End Namespace
