@@ -44,6 +44,16 @@ Friend Module Ui
         If Erro IsNot Nothing Then Throw New Exception(Erro.Message, Erro)
     End Sub
 
+    ''' <summary>On the UI thread: lets its messages run until Condicao holds or the time is up.</summary>
+    Public Function Esperar(Condicao As Func(Of Boolean), Optional Segundos As Integer = 60) As Boolean
+        Dim Limite As DateTime = DateTime.Now.AddSeconds(Segundos)
+        While Not Condicao() AndAlso DateTime.Now < Limite
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+        Return Condicao()
+    End Function
+
     Private Sub Responder(sender As Object, e As EventArgs)
         For Each Caixa As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If Not Caixa.GetType().Name.Contains("MessageBox") Then Continue For
