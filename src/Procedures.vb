@@ -1048,7 +1048,7 @@ Module Procedures
 
                 Reg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Internet Settings", False)
 
-                If Reg.GetValue("ProxyEnable") = 1 Then
+                If Reg IsNot Nothing AndAlso Reg.GetValue("ProxyEnable") = 1 Then
                     Array = Split(Reg.GetValue("ProxyServer"), ":")
                     Host = Array(0)
                     Port = Array(1)

@@ -10,6 +10,8 @@ Friend Module Ui
     Private ReadOnly Fila As New BlockingCollection(Of Action)
     Public ReadOnly Mensagens As New List(Of String)
     Public Resposta As DialogResult = DialogResult.OK
+    ''' <summary>What to do, once, in a window of the program when it opens (by its type name).</summary>
+    Public ReadOnly Ao_Abrir As New Dictionary(Of String, Action(Of Form))
 
     Sub New()
         Dim Linha As New Thread(
@@ -56,6 +58,11 @@ Friend Module Ui
 
     Private Sub Responder(sender As Object, e As EventArgs)
         For Each Caixa As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If Ao_Abrir.ContainsKey(Caixa.GetType().Name) AndAlso Caixa.Visible Then
+                Dim Acao As Action(Of Form) = Ao_Abrir(Caixa.GetType().Name)
+                Ao_Abrir.Remove(Caixa.GetType().Name)
+                Caixa.BeginInvoke(Sub() Acao(Caixa))
+            End If
             If Not Caixa.GetType().Name.Contains("MessageBox") Then Continue For
             Dim Texto = Caixa.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             Mensagens.Add(If(Texto Is Nothing, Caixa.Text, CStr(Texto.GetValue(Caixa))))
