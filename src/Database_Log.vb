@@ -36,10 +36,6 @@ Module Database_Log
                     " LOG ON  " & vbCrLf &
                     "( NAME = N'" & Nome_Database_Log & "_Log', FILENAME = N'" & Diretorio_nMivorio & "\Database\Log\" & Nome_Database_Log & "_Log.LDF', MAXSIZE = UNLIMITED, FILEGROWTH = 10%)"
 
-            ' Runs on CnBanco_Log as connected at this point, before the connection is switched to
-            ' the history database.
-            Deleta_E_Recria_Tabelas_Ja_Existentes_De_Log()
-
             Dim UDF As String = ""
             ' Sent as one batch, and only right after the database is created. An existing history
             ' database keeps its current options.
@@ -227,6 +223,8 @@ Module Database_Log
 
                 End If
             End If
+            ' Both branches have switched CnBanco_Log to the history database by now.
+            Deleta_E_Recria_Tabelas_Ja_Existentes_De_Log()
             If mRecordset_DB.State = 1 Then mRecordset_DB.Close()
             ' The copy is all-or-nothing per source database. Once any row from it has
             ' CD_LOG_EMPRESARIAL > 0, this step is skipped, and entries added to the source later

@@ -13,7 +13,7 @@ Module Update_FK
             frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).Selected = False
             frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).DefaultCellStyle.BackColor = cor_Download
             frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).Cells("Descricao_DB").Value = "Aguarde... Atualizando FK - " & pUpdate_Opcoes.Banco.ToString & "."
-            frm_principal.st_Status.Text = "Aguarde... Atualizando FK - " & pUpdate_Opcoes.Banco & "."
+            frm_principal.st_Status.Text = "Aguarde... Atualizando FK - " & pUpdate_Opcoes.Banco.ToString & "."
             Application.DoEvents()
 
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor

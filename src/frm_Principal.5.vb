@@ -100,12 +100,12 @@ Partial Public Class frm_Principal
                 oArquivo.Write(Ds_Erros)
             End If
             oArquivo.Close()
-            If Trim(Ds_Erros) = "" Then
+            If Trim(Ds_Erros) = "" And Not X_Log Then
                 If File.Exists(My.Application.Info.DirectoryPath & "\" & X_Nome_Arquivo) = True Then
                     System.IO.File.Delete(My.Application.Info.DirectoryPath & "\" & X_Nome_Arquivo)
                 End If
             End If
-            If Trim(Ds_Erros_Database_Log) = "" Then
+            If Trim(Ds_Erros_Database_Log) = "" And X_Log Then
                 If File.Exists(My.Application.Info.DirectoryPath & "\" & X_Nome_Arquivo) = True Then
                     System.IO.File.Delete(My.Application.Info.DirectoryPath & "\" & X_Nome_Arquivo)
                 End If
@@ -127,7 +127,7 @@ Partial Public Class frm_Principal
 
             oArquivo.Close()
             If X_Abrir Then
-                If X_Log Then
+                If Not X_Log Then
                     If Trim(Ds_Erros) = "" Then
                         MsgBox("NENHUM ERRO LOCALIZADO NA ATUALIZAÇÃO DE BANCO DE DADOS.", MsgBoxStyle.Information, My.Application.Info.Title)
                         Exit Sub

@@ -1,0 +1,110 @@
+Imports nAtualizador
+
+Public Class JornadaTests
+    Private Function Principal() As frm_Principal
+        Dim Form As frm_Principal = Testes.Nova_Principal()
+        Form.Show()
+        Return Form
+    End Function
+
+    <Fact>
+    Public Sub Load_troca_as_dlls_pendentes_e_mostra_a_versao()
+        File.WriteAllText("Pendente.dll", "antiga")
+        File.WriteAllText("Pendente_Novo.dll", "nova")
+        Dim Versao As String = ""
+        Try
+            Ui.Executar(Sub()
+                            Dim Form As frm_Principal = Principal()
+                            Versao = Form.lbl_Versao_Atualizador.Text
+                            Form.Close()
+                        End Sub)
+            Assert.Equal("nova", File.ReadAllText("Pendente.dll"))
+            Assert.False(File.Exists("Pendente_Novo.dll"))
+            Assert.False(File.Exists("Pendente.dll.bak"))
+            Assert.Equal(GetType(frm_Principal).Assembly.GetName().Version.ToString(), Versao)
+        Finally
+            File.Delete("Pendente.dll")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Proximo_recusa_Nenhum_e_para_quando_o_servidor_nao_responde()
+        Dim Aba_Nenhum, Aba_Matriz As TabPage
+        Dim Texto_Nenhum, Texto_Matriz As String
+        Ui.Executar(Sub()
+                        Dim Form As frm_Principal = Principal()
+                        Ui.Mensagens.Clear()
+                        Form.btn_Proximo_Dados_Personalizacao.PerformClick()
+                        Aba_Nenhum = Form.tab_Principal.SelectedTab
+                        Texto_Nenhum = String.Join("|", Ui.Mensagens)
+                        Ui.Mensagens.Clear()
+                        Form.cmb_Conexao.Text = "Matriz"
+                        Form.btn_Proximo_Dados_Personalizacao.PerformClick()
+                        Aba_Matriz = Form.tab_Principal.SelectedTab
+                        Texto_Matriz = String.Join("|", Ui.Mensagens)
+                        Assert.Same(Form.tab_Bem_Vindo, Aba_Nenhum)
+                        Assert.Same(Form.tab_Bem_Vindo, Aba_Matriz)
+                        Form.Close()
+                    End Sub)
+        Assert.Equal("SELECIONE A CONEXÃO PARA EFETUAR A ATUALIZAÇÃO.", Texto_Nenhum)
+        Assert.StartsWith("OCORREU UMA FALHA: PROBLEMAS COM ACESSO AO SERVIDOR DE BANCO DE DADOS!", Texto_Matriz)
+        Assert.Equal(0, Variaveis.CnBanco.State)
+    End Sub
+
+    <Fact>
+    Public Sub Ultima_Versao_recusa_Nenhum_e_para_quando_o_servidor_nao_responde()
+        Dim Texto_Nenhum, Texto_Matriz As String
+        Dim Arquivo_Baixado As Boolean
+        Ui.Executar(Sub()
+                        Dim Form As frm_Principal = Principal()
+                        Ui.Mensagens.Clear()
+                        Form.btn_Ultima_Versao_Atualizador.PerformClick()
+                        Texto_Nenhum = String.Join("|", Ui.Mensagens)
+                        Ui.Mensagens.Clear()
+                        Form.cmb_Conexao.Text = "Filial"
+                        Form.btn_Ultima_Versao_Atualizador.PerformClick()
+                        Texto_Matriz = String.Join("|", Ui.Mensagens)
+                        Arquivo_Baixado = File.Exists("nAtualizador.zip")
+                        Form.Close()
+                    End Sub)
+        Assert.Equal("SELECIONE A CONEXÃO PARA EFETUAR A ATUALIZAÇÃO.", Texto_Nenhum)
+        Assert.StartsWith("OCORREU UMA FALHA: PROBLEMAS COM ACESSO AO SERVIDOR DE BANCO DE DADOS!", Texto_Matriz)
+        Assert.False(Arquivo_Baixado)
+    End Sub
+
+    <Fact>
+    Public Sub Detalhes_gravam_cada_registro_e_dizem_quando_nao_ha_erro()
+        File.Delete("Atualizacao_Database.txt")
+        File.Delete("Atualizacao_Database_Log.txt")
+        Ui.Mensagens.Clear()
+        Ui.Executar(Sub()
+                        Dim Form As frm_Principal = Principal()
+                        Variaveis.Ds_Erros = ""
+                        Variaveis.Ds_Erros_Database_Log = "erro do log"
+                        Chamar(Form, "lkb_Detalhes_Atualizacao_LinkClicked", Form.lkb_Detalhes_Atualizacao, Nothing)
+                        Chamar(Form, "lkb_Detalhes_Atualizacao_Log_LinkClicked", Form.lkb_Detalhes_Atualizacao_Log, Nothing)
+                        Form.Close()
+                    End Sub)
+        Assert.False(File.Exists("Atualizacao_Database.txt"))
+        Assert.Equal("erro do log", File.ReadAllText("Atualizacao_Database_Log.txt"))
+        Assert.Contains("Conexão: Nenhum", File.ReadAllText("Opcoes_Atualizacao.txt"))
+        Assert.Equal("NENHUM ERRO LOCALIZADO NA ATUALIZAÇÃO DE BANCO DE DADOS.", Ui.Mensagens.First())
+        Assert.DoesNotContain("NENHUM ERRO LOCALIZADO NA ATUALIZAÇÃO DE BANCO DE DADOS LOG.", Ui.Mensagens)
+    End Sub
+
+    <Fact>
+    Public Sub Enviar_Email_grava_os_registros_e_sem_rede_mostra_a_falha()
+        File.Delete("Opcoes_Atualizacao.txt")
+        Ui.Mensagens.Clear()
+        Ui.Executar(Sub()
+                        Dim Form As frm_Principal = Principal()
+                        Form.lb_Licencas.Items.Add("12.345.678/0001-90")
+                        Form.lb_Licencas.SelectedIndex = 0
+                        Chamar(Form, "lkb_Enviar_Email_LinkClicked", Form.lkb_Enviar_Email, Nothing)
+                        Form.Close()
+                    End Sub)
+        Assert.Contains("Conexão: Nenhum", File.ReadAllText("Opcoes_Atualizacao.txt"))
+        Assert.DoesNotContain("EMAIL ENVIADO COM SUCESSO!", Ui.Mensagens)
+        Assert.Contains("Message could not be sent.", Ui.Mensagens)
+    End Sub
+End Class
