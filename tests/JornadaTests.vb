@@ -107,4 +107,90 @@ Public Class JornadaTests
         Assert.DoesNotContain("EMAIL ENVIADO COM SUCESSO!", Ui.Mensagens)
         Assert.Contains("Message could not be sent.", Ui.Mensagens)
     End Sub
+
+    <Fact>
+    Public Sub Conclusao_compartilha_os_pacotes_apaga_os_zips_e_agenda_a_troca_de_dlls()
+        Dim Pasta As String = Testes.Pasta_Temporaria()
+        File.WriteAllText(Path.Combine(Pasta, "nMivorioEmpresarial.zip"), "pacote")
+        File.WriteAllText(Path.Combine(Pasta, "Biblioteca_Novo.dll"), "nova")
+        File.Delete("Opcoes_Atualizacao.txt")
+        Dim Aba As TabPage = Nothing, Concluida As TabPage = Nothing
+        Dim Status As String = ""
+        Ui.Mensagens.Clear()
+        Ui.Executar(Sub()
+                        Dim Form As frm_Principal = Principal()
+                        Variaveis.Diretorio_nMivorio = Pasta
+                        Variaveis.Lista_Grid_Arquivos.Clear()
+                        Variaveis.Lista_Grid_Arquivos.Add(New Arquivos_Atualizacao("Mivorio Empresarial", "nMivorioEmpresarial.zip", Nothing, Tipos.TBackup.Arquivo, "", True))
+                        Form.dgv_Arquivos.DataSource = Variaveis.Lista_Grid_Arquivos
+                        Form.cmb_Versoes.Items.Add("26.4.0.0")
+                        Form.cmb_Versoes.SelectedIndex = 0
+                        Variaveis.X_Atualizar_Database = True
+                        Chamar(Form, "Atualizacao_Concluida")
+                        Aba = Form.tab_Principal.SelectedTab
+                        Concluida = Form.tab_Concluido
+                        Status = Form.st_Status.Text
+                        Form.Close()
+                    End Sub)
+        Variaveis.X_Atualizar_Database = False
+        Assert.True(File.Exists(Path.Combine(Pasta, "Atualizacao", "Versoes", "26.4.0.0", "nMivorioEmpresarial.zip")))
+        Assert.False(File.Exists(Path.Combine(Pasta, "nMivorioEmpresarial.zip")))
+        Assert.Contains("Biblioteca_Novo.dll", File.ReadAllText(Path.Combine(Pasta, "swap_dlls.bat")))
+        Assert.True(File.Exists("Opcoes_Atualizacao.txt"))
+        Assert.Contains(Ui.Mensagens, Function(m) m.Contains("Natureza do Evento: Atualiza_Versao"))
+        Assert.Same(Concluida, Aba)
+        Assert.Equal("Atualização Concluída.", Status)
+    End Sub
+
+    <Fact>
+    Public Sub Opcoes_do_assistente_seguem_suas_regras()
+        File.WriteAllText("conexao_gerenciador.xml", "<servidor/>")
+        Try
+            Ui.Executar(Sub()
+                            Dim Form As frm_Principal = Principal()
+                            Form.tab_Principal.SelectTab(Form.tab_Opcoes)
+                            Form.X_Rede_Local.Checked = True
+                            Assert.True(Form.pnl_Caminho_Rede.Visible)
+                            Form.X_Link_Alernativo.Checked = True
+                            Assert.Equal("http://updates.example/download/windows/ProdutoEmp/", Variaveis.Url_Remota)
+                            Form.X_Link_Alernativo.Checked = False
+                            Assert.Equal("http://127.0.0.1:8000/versoes/", Variaveis.Url_Remota)
+
+                            Chamar(Form, "Configura_Grids")
+                            Form.clb_Opcoes.SetItemChecked(1, True)
+                            Form.cbReatualizarBaseDados.Checked = True
+                            Assert.Empty(Form.clb_Opcoes.CheckedItems)
+                            Assert.False(Form.X_Rede_Local.Checked)
+                            Assert.False(Form.clb_Opcoes.Enabled)
+                            Form.clb_Opcoes.SetItemChecked(Form.clb_Opcoes.Items.IndexOf("Atualizar Base de Dados"), True)
+                            Assert.False(Form.cbReatualizarBaseDados.Checked)
+
+                            Variaveis.Ds_Versao_Atual_Database = "1.2.0.0"
+                            Form.cmb_Versoes.Items.AddRange({"26.4.0.0", "1.2.0.0"})
+                            Form.cmb_Versoes.SelectedIndex = 1
+                            Assert.True(Form.cbReatualizarBaseDados.Enabled)
+                            Form.cbReatualizarBaseDados.Checked = True
+                            Form.cmb_Versoes.SelectedIndex = 0
+                            Assert.False(Form.cbReatualizarBaseDados.Enabled)
+                            Assert.False(Form.cbReatualizarBaseDados.Checked)
+
+                            Form.btn_Voltar_Dados_Personalizacao.PerformClick()
+                            Assert.Same(Form.tab_Bem_Vindo, Form.tab_Principal.SelectedTab)
+                            Variaveis.Atualizou_Arquivos = True
+                            Variaveis.Atualizou_Banco_Dados = False
+                            Form.btn_Avancar_Arquivos.Enabled = True
+                            Form.tab_Principal.SelectTab(Form.tab_Arquivos_Sistema)
+                            Form.btn_Avancar_Arquivos.PerformClick()
+                            Assert.Same(Form.tab_Concluido, Form.tab_Principal.SelectedTab)
+                            Variaveis.Atualizou_Arquivos = False
+
+                            Ui.Mensagens.Clear()
+                            Testes.Definir(Form, "caminhoLogErros", Path.Combine(Testes.Pasta_Temporaria(), "nao_existe.txt"))
+                            Form.Close()
+                            Assert.StartsWith("Foram encontradas inconsistências na estrutura da base de dados", Ui.Mensagens.Single())
+                        End Sub)
+        Finally
+            File.Delete("conexao_gerenciador.xml")
+        End Try
+    End Sub
 End Class

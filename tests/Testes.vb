@@ -16,6 +16,10 @@ Friend Module Testes
         End Try
     End Function
 
+    Public Sub Definir(Alvo As Object, Campo As String, Valor As Object)
+        Alvo.GetType().GetField(Campo, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Alvo, Valor)
+    End Sub
+
     ''' <summary>Writes a zip holding each name with its text.</summary>
     Public Sub Criar_Zip(Arquivo As String, ParamArray Nomes_Textos() As String)
         Directory.CreateDirectory(Path.GetDirectoryName(Arquivo))
