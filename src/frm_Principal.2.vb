@@ -357,6 +357,7 @@ Partial Public Class frm_Principal
         Call Carregar_Configuracao_Ultima_Atualizacao(0)
 
         Call Carrega_Configuracoes()
+        If X_Link_Alernativo.Checked Then X_Link_Alernativo_CheckedChanged(X_Link_Alernativo, EventArgs.Empty)
         Call Configuracao_Proxy()
         Call Carrega_Combo()
         Call Alinha_Grid()

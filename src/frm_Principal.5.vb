@@ -33,7 +33,7 @@ Partial Public Class frm_Principal
             Configura_Tab(tab_Concluido)
         End If
         If X_Atualizar_Database = True Then
-            If Atualizou_Banco_Dados = False Then
+            If Atualizou_Banco_Dados = True Then
                 Call Configura_Tab(tab_Banco_Dados)
             End If
         Else

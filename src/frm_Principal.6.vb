@@ -296,7 +296,7 @@ Partial Public Class frm_Principal
             ' New codes continue after the current highest code. For example, with a maximum of
             ' 120 the first inserted row gets 121, the next 122, and so on.
             Dim maxCodigoOperacaoFiscal As Integer = retornarValorConsulta(Of Integer)("SELECT MAX(CD_OPERACAO_FISCAL) FROM TBL_OPERACAO_FISCAL", 0, False)
-            For i As Integer = 1 To vetorOperacoes.Length - 1
+            For i As Integer = 1 To vetorOperacoes.Length
                 ' The statement opens the value list and supplies only the key and a comma, so
                 ' element i - 1 must hold the remaining column values and the closing parenthesis.
                 queryAlterada = query & " ( " & maxCodigoOperacaoFiscal + i & "," & RetornaVetorOperacao()(i - 1).ToString

@@ -18,6 +18,7 @@ Partial Public Class frm_Principal
 
     Private Sub tab_Opcoes_Enter(sender As System.Object, e As System.EventArgs) Handles tab_Opcoes.Enter
         lblVersaoAtualSistamaAtualizacao.Text = String.Format("VERSÃO ATUAL DO SISTEMA:  {0}", Variaveis.Ds_Versao_Atual_Database)
+        txt_Caminho.Text = Variaveis.Url_Rede_Local
     End Sub
 
     Private Sub cmb_Versoes_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmb_Versoes.SelectedIndexChanged

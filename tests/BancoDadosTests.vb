@@ -35,8 +35,8 @@ Public Class BancoDadosTests
         Dim Sem_Scripts As String = Nothing, Estrutura As String = Nothing
         Dim Erros_Sem_Scripts As String = ""
         Ui.Executar(Sub()
+                        Testes.Nova_Principal()
                         Variaveis.Diretorio_nMivorio = Pasta
-                        Variaveis.Ds_Erros = ""
                         Database_Atualizacao.Definir_Versao_Database("1.2.19.13")
                         Sem_Scripts = Database_Atualizacao.Atualiza_Scripts(True, "26.4.0.0", False)
                         Erros_Sem_Scripts = Variaveis.Ds_Erros

@@ -22,10 +22,9 @@ Public Class InicioTests
         File.Move("conexao.xml", "conexao.xml.bak")
         Try
             Ui.Mensagens.Clear()
-            Variaveis.Ds_Erros = ""
             Assert.Empty(Conexoes_Apos_Load())
             Assert.Empty(Ui.Mensagens)
-            Assert.Equal("", Variaveis.Ds_Erros)
+            Assert.Null(Variaveis.Ds_Erros)
         Finally
             File.Move("conexao.xml.bak", "conexao.xml")
         End Try

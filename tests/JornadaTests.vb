@@ -29,8 +29,8 @@ Public Class JornadaTests
 
     <Fact>
     Public Sub Proximo_recusa_Nenhum_e_para_quando_o_servidor_nao_responde()
-        Dim Aba_Nenhum, Aba_Matriz As TabPage
-        Dim Texto_Nenhum, Texto_Matriz As String
+        Dim Aba_Nenhum As TabPage = Nothing, Aba_Matriz As TabPage = Nothing
+        Dim Texto_Nenhum As String = "", Texto_Matriz As String = ""
         Ui.Executar(Sub()
                         Dim Form As frm_Principal = Principal()
                         Ui.Mensagens.Clear()
@@ -53,7 +53,7 @@ Public Class JornadaTests
 
     <Fact>
     Public Sub Ultima_Versao_recusa_Nenhum_e_para_quando_o_servidor_nao_responde()
-        Dim Texto_Nenhum, Texto_Matriz As String
+        Dim Texto_Nenhum As String = "", Texto_Matriz As String = ""
         Dim Arquivo_Baixado As Boolean
         Ui.Executar(Sub()
                         Dim Form As frm_Principal = Principal()
@@ -147,14 +147,17 @@ Public Class JornadaTests
         File.WriteAllText("conexao_gerenciador.xml", "<servidor/>")
         Try
             Ui.Executar(Sub()
+                            Procedures.Gravar_Configuracoes_Atualizacao(New Configuracao_Ultima_Atualizacao With {.Link_Alternativo = True})
                             Dim Form As frm_Principal = Principal()
-                            Form.tab_Principal.SelectTab(Form.tab_Opcoes)
-                            Form.X_Rede_Local.Checked = True
-                            Assert.True(Form.pnl_Caminho_Rede.Visible)
-                            Form.X_Link_Alernativo.Checked = True
                             Assert.Equal("http://updates.example/download/windows/ProdutoEmp/", Variaveis.Url_Remota)
+                            File.Delete("configuracoes_atualizacao.xml")
                             Form.X_Link_Alernativo.Checked = False
                             Assert.Equal("http://127.0.0.1:8000/versoes/", Variaveis.Url_Remota)
+
+                            Form.X_Rede_Local.Checked = True
+                            Form.tab_Principal.SelectTab(Form.tab_Opcoes)
+                            Assert.True(Form.pnl_Caminho_Rede.Visible)
+                            Assert.Equal("Atualizacao\Versoes\", Form.txt_Caminho.Text)
 
                             Chamar(Form, "Configura_Grids")
                             Form.clb_Opcoes.SetItemChecked(1, True)
@@ -177,12 +180,11 @@ Public Class JornadaTests
                             Form.btn_Voltar_Dados_Personalizacao.PerformClick()
                             Assert.Same(Form.tab_Bem_Vindo, Form.tab_Principal.SelectedTab)
                             Variaveis.Atualizou_Arquivos = True
-                            Variaveis.Atualizou_Banco_Dados = False
+                            Variaveis.X_Atualizar_Database = True
                             Form.btn_Avancar_Arquivos.Enabled = True
                             Form.tab_Principal.SelectTab(Form.tab_Arquivos_Sistema)
                             Form.btn_Avancar_Arquivos.PerformClick()
                             Assert.Same(Form.tab_Concluido, Form.tab_Principal.SelectedTab)
-                            Variaveis.Atualizou_Arquivos = False
 
                             Ui.Mensagens.Clear()
                             Testes.Definir(Form, "caminhoLogErros", Path.Combine(Testes.Pasta_Temporaria(), "nao_existe.txt"))
@@ -191,6 +193,7 @@ Public Class JornadaTests
                         End Sub)
         Finally
             File.Delete("conexao_gerenciador.xml")
+            File.Delete("configuracoes_atualizacao.xml")
         End Try
     End Sub
 End Class

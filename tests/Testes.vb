@@ -1,9 +1,14 @@
 Imports nAtualizador
 
 ''' <summary>What the tests share: a new main form as the program creates it, a call to one of
-''' its private steps, and a scratch folder.</summary>
+''' its private steps or fields, files and a scratch folder.</summary>
 Friend Module Testes
+    ''' <summary>A new main form, with the shared values as the program starts.</summary>
     Public Function Nova_Principal() As frm_Principal
+        For Each Campo As Reflection.FieldInfo In GetType(Variaveis).GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
+            Campo.SetValue(Nothing, If(Campo.FieldType.IsValueType, Activator.CreateInstance(Campo.FieldType), Nothing))
+        Next
+        GetType(Variaveis).TypeInitializer.Invoke(Nothing, Nothing)
         nAtualizador.My.MyProject.Forms.frm_Principal = Nothing
         Return nAtualizador.My.MyProject.Forms.frm_Principal
     End Function
@@ -43,6 +48,7 @@ End Module
 Friend Class Servidor_Http
     Implements IDisposable
     Private ReadOnly Ouvinte As New Net.HttpListener
+    Private ReadOnly Linha As Threading.Thread
     Public ReadOnly Endereco As String
 
     Public Sub New(Pasta As String)
@@ -52,7 +58,7 @@ Friend Class Servidor_Http
         Livre.Stop()
         Ouvinte.Prefixes.Add(Endereco)
         Ouvinte.Start()
-        Dim Linha As New Threading.Thread(
+        Linha = New Threading.Thread(
             Sub()
                 While Ouvinte.IsListening
                     Try
@@ -76,5 +82,6 @@ Friend Class Servidor_Http
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Ouvinte.Close()
+        Linha.Join(10000)
     End Sub
 End Class

@@ -16,6 +16,10 @@ Friend Module Ui
     Sub New()
         Dim Linha As New Thread(
             Sub()
+                ' The runner's own exe is the entry assembly here; the program's folder is that of
+                ' nAtualizador.exe, as when it starts.
+                GetType(ApplicationServices.ApplicationBase).GetField("m_AssemblyInfo", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(
+                    nAtualizador.My.MyProject.Application, New ApplicationServices.AssemblyInfo(GetType(nAtualizador.frm_Principal).Assembly))
                 Dim Relogio As New Windows.Forms.Timer With {.Interval = 100}
                 AddHandler Relogio.Tick, AddressOf Responder
                 Relogio.Start()
