@@ -48,6 +48,7 @@ Public Class JornadaTests
                     End Sub)
         Assert.Equal("SELECIONE A CONEXÃO PARA EFETUAR A ATUALIZAÇÃO.", Texto_Nenhum)
         Assert.StartsWith("OCORREU UMA FALHA: PROBLEMAS COM ACESSO AO SERVIDOR DE BANCO DE DADOS!", Texto_Matriz)
+        Assert.Equal("senha123", Variaveis.Senha_DB)
         Assert.Equal(0, Variaveis.CnBanco.State)
     End Sub
 
