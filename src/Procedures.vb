@@ -1114,8 +1114,8 @@ Module Procedures
     Public Sub Excluir_Index(ByVal X_Log As Boolean, ByVal Tabela As String, ByVal Indice As String)
         Try
             Executar_Comando(If(X_Log, CnBanco_Log, CnBanco), "DECLARE @TABELA SYSNAME = ?, @INDICE SYSNAME = ?; " &
-                "IF EXISTS (SELECT 1 FROM SYS.INDEXES WHERE OBJECT_ID = OBJECT_ID(@TABELA) AND NAME = @INDICE) " &
-                "EXEC ('DROP INDEX ' + QUOTENAME(@INDICE) + ' ON ' + QUOTENAME(@TABELA))", Tabela, Indice)
+                "DECLARE @SQL NVARCHAR(MAX) = N'DROP INDEX ' + QUOTENAME(@INDICE) + N' ON ' + QUOTENAME(@TABELA); " &
+                "IF EXISTS (SELECT 1 FROM SYS.INDEXES WHERE OBJECT_ID = OBJECT_ID(@TABELA) AND NAME = @INDICE) EXEC SP_EXECUTESQL @SQL", Tabela, Indice)
         Catch ex As Exception
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, False)
         End Try
@@ -1146,7 +1146,8 @@ Module Procedures
                 "SELECT @PK = I.NAME FROM SYS.INDEXES I JOIN SYS.INDEX_COLUMNS IC ON IC.OBJECT_ID = I.OBJECT_ID AND IC.INDEX_ID = I.INDEX_ID " &
                 "JOIN SYS.COLUMNS C ON C.OBJECT_ID = IC.OBJECT_ID AND C.COLUMN_ID = IC.COLUMN_ID " &
                 "WHERE I.OBJECT_ID = OBJECT_ID(@TABELA) AND I.IS_PRIMARY_KEY = 1 AND C.NAME IN (" & Colunas & "); " &
-                "IF @PK IS NOT NULL EXEC ('ALTER TABLE ' + QUOTENAME(@TABELA) + ' DROP CONSTRAINT ' + QUOTENAME(@PK))", Tabela)
+                "DECLARE @SQL NVARCHAR(MAX) = N'ALTER TABLE ' + QUOTENAME(@TABELA) + N' DROP CONSTRAINT ' + QUOTENAME(@PK); " &
+                "IF @PK IS NOT NULL EXEC SP_EXECUTESQL @SQL", Tabela)
         Catch ex As Exception
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, False)
         End Try
