@@ -10,9 +10,7 @@ Namespace ADODB
     Public Enum CursorTypeEnum
         adOpenUnspecified = -1
         adOpenForwardOnly = 0
-        adOpenKeyset = 1
         adOpenDynamic = 2
-        adOpenStatic = 3
     End Enum
 
     Public Enum LockTypeEnum
@@ -20,7 +18,6 @@ Namespace ADODB
         adLockReadOnly = 1
         adLockPessimistic = 2
         adLockOptimistic = 3
-        adLockBatchOptimistic = 4
     End Enum
 
     Public Enum CursorLocationEnum
@@ -122,12 +119,6 @@ Namespace ADODB
                 Dim coluna As DataColumn = If(TypeOf Index Is String, _recordset.Tabela.Columns(CStr(Index)), _recordset.Tabela.Columns(CInt(Index)))
                 If coluna Is Nothing Then Throw New IndexOutOfRangeException("Item não encontrado na coleção: " & CStr(Index))
                 Return New Field(_recordset, coluna.ColumnName)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _recordset.Tabela.Columns.Count
             End Get
         End Property
     End Class

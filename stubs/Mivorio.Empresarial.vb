@@ -1,6 +1,6 @@
 ' Stand-ins for the maker's Mivorio.Empresarial libraries (not served anywhere; UpdateDB/ holds
-' the update library): only the members the updater calls, written from its callers. Queries go to SQL Server through
-' System.Data.SqlClient; the context is a real linq2db DataConnection and the IoC kernel a real
+' the update library): only the members the updater calls, written from its callers. Queries go
+' to SQL Server through System.Data.SqlClient; the context is a real linq2db DataConnection and the IoC kernel a real
 ' Ninject kernel. The application server (nServerApp) is another program: its control service
 ' only asks the nServerApp processes of this machine to close and tells whether one still runs.
 Imports System.Data.SqlClient
@@ -98,10 +98,9 @@ Namespace Mivorio.Empresarial.Negocios
 
     Public Class ControleServerAppAtualizacaoServico
         Private Const NomeProcesso As String = "nServerApp"
-        Private ReadOnly _repositorio As Repositorio.RepositorioBase
 
+        ''' <summary>The repository is the caller's; processes are asked directly.</summary>
         Public Sub New(repositorio As Repositorio.RepositorioBase)
-            _repositorio = repositorio
         End Sub
 
         Public Sub SolicitarFechamentoApp()
