@@ -88,10 +88,11 @@ Module Database_Atualizacao
 
     ''' <summary>
     ''' Updates the database's structure to Versao. A database older than 1216 is brought to the
-    ''' reference database (CnBanco_Limpa) step by step, one row of dgv_Banco_Dados each; any
-    ''' other runs the SQL scripts the update brings in Scripts\&lt;Versao&gt; of the install
-    ''' folder. Returns "" when it ran clean, "error" when it could not run, or else the path of
-    ''' the file that lists what failed.
+    ''' reference database (CnBanco_Limpa, version 1.2.19.13) step by step, one row of
+    ''' dgv_Banco_Dados each, with the tables of each version that _cfg.nia_update.XML lists
+    ''' above the database's recorded one; any other runs the SQL scripts the update brings in
+    ''' Scripts\&lt;Versao&gt; of the install folder. Returns "" when it ran clean, "error" when it
+    ''' could not run, or else the path of the file that lists what failed.
     ''' </summary>
     Public Function Atualiza_Scripts(ByVal X_Trigger As Boolean, ByVal Versao As String, ByVal Reatualizar As Boolean) As String
         Dim Inicio_Erros As Integer = Len(Ds_Erros)
@@ -104,17 +105,19 @@ Module Database_Atualizacao
                     Return "error"
                 End If
 
-                Dim Versao_Database As New Version(Ds_Versao_Atual_Database)
-                Dim Versao_Escolhida As New Version(Versao)
-                Dim Versoes = From Item As Object In frm_Principal.cmb_Versoes.Items
-                              Let Versao_Item = New Version(Item.ToString())
-                              Where Versao_Item <= Versao_Escolhida AndAlso (Versao_Item > Versao_Database OrElse (Reatualizar AndAlso Versao_Item = Versao_Escolhida))
+                Dim Versao_Database As New Version(Trim(Busca_Campo_Tabela("DS_VERSAO", "DBO.TBL_CONFIGURACOES_SERVER_APP", "", CnBanco)))
+                Dim Versao_Conversao As New Version("1.2.19.13")
+                Dim Xml_Versoes As New Xml.XmlDocument
+                Xml_Versoes.Load(Diretorio_nMivorio & "\_cfg.nia_update.XML")
+                Dim Versoes = From No As Xml.XmlNode In Xml_Versoes.SelectNodes("//versoes_disponiveis/versao")
+                              Let Versao_Item = New Version(Trim(No.InnerText))
+                              Where Versao_Item > Versao_Database AndAlso Versao_Item <= Versao_Conversao
                               Order By Versao_Item
-                              Select Nome = Item.ToString()
+                              Select Nome = Versao_Item.ToString()
                 For Each Versao_Item As String In Versoes
                     Load_Tabelas.n(Versao_Item)
                 Next
-                Load_Views.Pegar_Views(Versao)
+                Load_Views.Pegar_Views(Versao_Conversao.ToString())
                 Load_Procedures.m()
 
                 Dim Opcoes As New Update_Opcoes(CnBanco, CnBanco_Limpa, Tipos.TDatabase.EMPRESARIAL, X_Trigger)
@@ -166,6 +169,7 @@ Module Database_Atualizacao
     Public Function Executar_Comando(ByVal Conexao As ADODB.Connection, ByVal Sql As String, ParamArray Valores() As Object) As ADODB.Recordset
         Dim Cmd As New ADODB.Command
         Cmd.ActiveConnection = Conexao
+        Cmd.CommandTimeout = Conexao.CommandTimeout
         Cmd.CommandText = Sql
         For Each Valor As Object In Valores
             Cmd.Parameters.Append(Cmd.CreateParameter("", ADODB.DataTypeEnum.adVarWChar, ADODB.ParameterDirectionEnum.adParamInput, 4000, Valor))

@@ -1113,7 +1113,7 @@ Module Procedures
 
     Public Sub Excluir_Index(ByVal X_Log As Boolean, ByVal Tabela As String, ByVal Indice As String)
         Try
-            Executar_Comando(If(X_Log, CnBanco_Log, CnBanco), "DECLARE @TABELA SYSNAME = ?, @INDICE SYSNAME = ?; " &
+            Executar_Comando(If(X_Log, CnBanco_Log, CnBanco), "SET NOCOUNT ON; DECLARE @TABELA SYSNAME = ?, @INDICE SYSNAME = ?; " &
                 "DECLARE @SQL NVARCHAR(MAX) = N'DROP INDEX ' + QUOTENAME(@INDICE) + N' ON ' + QUOTENAME(@TABELA); " &
                 "IF EXISTS (SELECT 1 FROM SYS.INDEXES WHERE OBJECT_ID = OBJECT_ID(@TABELA) AND NAME = @INDICE) EXEC SP_EXECUTESQL @SQL", Tabela, Indice)
         Catch ex As Exception
@@ -1124,7 +1124,7 @@ Module Procedures
     ''' <summary>Drops the column, first dropping its default and the keys and indexes that hold it.</summary>
     Public Sub Excluir_Coluna(ByVal X_Log As Boolean, ByVal Tabela As String, ByVal Coluna As String)
         Try
-            Executar_Comando(If(X_Log, CnBanco_Log, CnBanco), "DECLARE @TABELA SYSNAME = ?, @COLUNA SYSNAME = ?, @SQL NVARCHAR(MAX) = N''; " &
+            Executar_Comando(If(X_Log, CnBanco_Log, CnBanco), "SET NOCOUNT ON; DECLARE @TABELA SYSNAME = ?, @COLUNA SYSNAME = ?, @SQL NVARCHAR(MAX) = N''; " &
                 "DECLARE @ID_TABELA INT = OBJECT_ID(@TABELA), @ID_COLUNA INT = COLUMNPROPERTY(OBJECT_ID(@TABELA), @COLUNA, 'COLUMNID'); " &
                 "IF @ID_COLUNA IS NOT NULL BEGIN " &
                 "SELECT @SQL = @SQL + N'ALTER TABLE ' + QUOTENAME(@TABELA) + N' DROP CONSTRAINT ' + QUOTENAME(NAME) + N'; ' FROM SYS.DEFAULT_CONSTRAINTS WHERE PARENT_OBJECT_ID = @ID_TABELA AND PARENT_COLUMN_ID = @ID_COLUNA; " &
@@ -1142,7 +1142,7 @@ Module Procedures
     ''' <summary>Drops the primary key of Tabela over Colunas, a quoted IN list such as "'CD_ID'".</summary>
     Public Sub Excluir_PK(ByVal Tabela As String, ByVal Colunas As String)
         Try
-            Executar_Comando(CnBanco, "DECLARE @TABELA SYSNAME = ?, @PK SYSNAME; " &
+            Executar_Comando(CnBanco, "SET NOCOUNT ON; DECLARE @TABELA SYSNAME = ?, @PK SYSNAME; " &
                 "SELECT @PK = I.NAME FROM SYS.INDEXES I JOIN SYS.INDEX_COLUMNS IC ON IC.OBJECT_ID = I.OBJECT_ID AND IC.INDEX_ID = I.INDEX_ID " &
                 "JOIN SYS.COLUMNS C ON C.OBJECT_ID = IC.OBJECT_ID AND C.COLUMN_ID = IC.COLUMN_ID " &
                 "WHERE I.OBJECT_ID = OBJECT_ID(@TABELA) AND I.IS_PRIMARY_KEY = 1 AND C.NAME IN (" & Colunas & "); " &
@@ -1168,7 +1168,7 @@ Module Procedures
                 "AND DC.PARENT_COLUMN_ID = COLUMNPROPERTY(OBJECT_ID(C.TABLE_NAME), C.COLUMN_NAME, 'COLUMNID') " &
                 "WHERE C.TABLE_NAME = ? AND C.COLUMN_NAME = ?", Tabela, Coluna)
 
-            If Rst.RecordCount <= 0 Then
+            If Rst.EOF Then
                 Return True
             End If
 

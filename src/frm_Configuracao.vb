@@ -102,7 +102,7 @@ Public Class frm_Configuracao
                 wSW.Close()
                 ' This branch leaves Origem_Versoes and InstacaoPDVStandaloneClient unchanged;
                 ' only the existing-file branch sets them.
-                MyBase.Dispose()
+                Me.Close()
             Else
                 Dim Path As String = My.Application.Info.DirectoryPath & "\config_atualizador.xml"
                 Dim xmlDoc As New XmlDocument
@@ -154,7 +154,7 @@ Public Class frm_Configuracao
                 Origem_Versoes = cmb_VersaoDownload.SelectedIndex
                 InstacaoPDVStandaloneClient = cmb_InstalacaoPDVStandaloneClient.SelectedIndex
 
-                MyBase.Dispose()
+                Me.Close()
             End If
 
         Catch ex As Exception

@@ -250,6 +250,7 @@ Namespace ADODB
     Public Class Command
         Public Property ActiveConnection As Connection
         Public Property CommandText As String = ""
+        Public Property CommandTimeout As Integer = 30
         Public ReadOnly Property Parameters As New Parameters
 
         Public Function CreateParameter(Name As String, Type As DataTypeEnum, Direction As ParameterDirectionEnum, Size As Integer, Value As Object) As Parameter
@@ -270,6 +271,7 @@ Namespace ADODB
                 End If
             Next
             Dim comando As SqlCommand = ActiveConnection.CriarComando(sql.ToString())
+            comando.CommandTimeout = CommandTimeout
             For i As Integer = 0 To Parameters.Lista.Count - 1
                 comando.Parameters.AddWithValue("@P" & (i + 1), If(Parameters.Lista(i).Value, DBNull.Value))
             Next
