@@ -1,6 +1,6 @@
 ''' <summary>
 ''' One update step. Each constructor fills only the fields it takes; the rest keep their defaults:
-''' empty text, False, or TBackup's default.
+''' empty text, zero, False, or TBackup's default.
 ''' </summary>
 Public Class Arquivos_Atualizacao
 	Private _Atualizar As Boolean = False
@@ -9,7 +9,7 @@ Public Class Arquivos_Atualizacao
 	Private _Backup As Tipos.TBackup
 	Private _Descricao As String = ""
 	Private _Pasta_Backup As String = ""
-	Private _Percentual As String = ""
+	Private _Percentual As Long
 	Private _Dados_Padrao As Boolean = False
 	Private _Descrisao_Dados_Padrao As String = ""
 	Public Sub New()
@@ -153,10 +153,6 @@ Public Class Arquivos_Atualizacao
 			_Pasta_Backup = value
 		End Set
 	End Property
-	''' <summary>
-	''' The value is kept as text and converted to Long on every read, so read it only after a
-	''' number has been stored.
-	''' </summary>
 	Public Property Percentual() As Long
 		Get
 			Return _Percentual

@@ -2,6 +2,8 @@ Imports nAtualizador.Procedures
 Imports ADODB
 Module Compara_Tabelas
     Public Sub j()
+        Dim rs_Ajuste_Limpa As New Recordset
+        Dim rs_Ajuste As New Recordset
         Try
             Cursor.Current = Cursors.WaitCursor
 
@@ -13,11 +15,9 @@ Module Compara_Tabelas
             Application.DoEvents()
 
             Dim ds_comando As String = ""
-            Dim rs_Ajuste_Limpa As New Recordset
             rs_Ajuste_Limpa.ActiveConnection = CnBanco_Limpa
             rs_Ajuste_Limpa.CursorLocation = CursorLocationEnum.adUseClient
 
-            Dim rs_Ajuste As New Recordset
             rs_Ajuste.ActiveConnection = CnBanco
             rs_Ajuste.CursorLocation = CursorLocationEnum.adUseClient
 
@@ -141,6 +141,10 @@ Module Compara_Tabelas
             frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Cells("Descricao_DB").Value = "OK. Carregando Tabelas Gerais do Banco de Dados."
             Cursor.Current = Cursors.Default
         Catch ex As Exception
+            ' The recordsets and the wait cursor are released on failure too.
+            If rs_Ajuste_Limpa IsNot Nothing AndAlso rs_Ajuste_Limpa.State = 1 Then rs_Ajuste_Limpa.Close()
+            If rs_Ajuste IsNot Nothing AndAlso rs_Ajuste.State = 1 Then rs_Ajuste.Close()
+            Cursor.Current = Cursors.Default
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, True)
         End Try
     End Sub

@@ -73,6 +73,7 @@ Module Compara_Tabelas_Log
                                                 "JOIN SYS.TYPES ON SYS.COLUMNS.USER_TYPE_ID = SYS.TYPES.USER_TYPE_ID " &
                                                 "JOIN SYS.TABLES ON SYS.COLUMNS.OBJECT_ID = SYS.TABLES.OBJECT_ID " &
                                             "WHERE SYS.TABLES.NAME = '" & Replace(ds_tabela, "'", "''") & "' " &
+                                                "AND SYS.COLUMNS.NAME <> 'CD_LOG_HISTORICO_DB' " &
                                             "GROUP BY SYS.TABLES.NAME"
                             .Open(ds_comando, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
                             ds_comando = String.Empty

@@ -68,8 +68,9 @@ Class DataGridViewProgressCell
                 g.DrawString(percent.ToString() + "%", cellStyle.Font, foreColorBrush, cellBounds.X +
              cellBounds.Width / 2 - 5, cellBounds.Y + 2)
             Else
-                ' At 0% there is no bar. The current row's text uses the selection fore color.
-                If Me.DataGridView.CurrentRow.Index = rowIndex Then
+                ' At 0% there is no bar. The current row's text uses the selection fore color; with
+                ' no current row every row uses the plain one.
+                If Me.DataGridView.CurrentRow IsNot Nothing AndAlso Me.DataGridView.CurrentRow.Index = rowIndex Then
                     g.DrawString(percent.ToString() + "%", cellStyle.Font, New SolidBrush(cellStyle.SelectionForeColor), cellBounds.X +
             cellBounds.Width / 2 - 5, cellBounds.Y + 2)
                 Else

@@ -13,6 +13,7 @@ Module Database_Arquivos
     ''' </summary>
     Public Sub Verifica_Database()
 
+        Dim TRs As New ADODB.Recordset
         Try
 
             frm_Principal.st_Status.Text = "Aguarde... Verificando Diretório Database Arquivos BD."
@@ -33,7 +34,6 @@ Module Database_Arquivos
             Application.DoEvents()
 
             Dim Sql As String = ""
-            Dim TRs As New ADODB.Recordset
 
             Dim ComandoSQL As String = ""
             Dim Database_Name As String = "ArquivosBD"
@@ -180,6 +180,8 @@ Module Database_Arquivos
 
         Catch ex As Exception
 
+            frm_Principal.Cursor = Cursors.Default
+            If TRs IsNot Nothing AndAlso TRs.State = 1 Then TRs.Close()
             ' Failures are appended to Ds_Erros instead of being raised, so the caller continues.
             Ds_Erros += "MÉTODO: " + System.Reflection.MethodBase.GetCurrentMethod().Name + vbCrLf & _
                         "Falha ao Gerar Database Arquivos BD - " + ex.Message + vbCrLf
@@ -359,6 +361,9 @@ Module Database_Arquivos
 
         Try
 
+            ' The version is read first, so the filter below uses the database's current one.
+            Call Get_Versao_Database()
+
             ' Limits the download to the current database version. A blank Nome_Arquivo returns
             ' every file of that version.
             Dim Sql_Complemento As String = "(DS_VERSAO = '" + Replace(Ds_Versao_Atual_Database, "'", "''") + "')"
@@ -407,8 +412,6 @@ Module Database_Arquivos
                 File.Delete(Diretorio_nMivorio + "\" + Nome_Arquivo)
 
             End If
-
-            Call Get_Versao_Database()
 
             frm_Principal.st_Status.Text = "Aguarde... Pesquisando Arquivos BD."
             Application.DoEvents()

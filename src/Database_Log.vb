@@ -6,6 +6,7 @@ Module Database_Log
     ''' database's log entries into it once. Errors go into Ds_Erros and are not rethrown.
     ''' </summary>
     Public Sub Verifica_Database_Log()
+        Dim v_Objeto As New ADODB.Recordset
         Try
             frm_Principal.st_Status.Text = "Aguarde... Verificando Diretório Database Log."
             Application.DoEvents()
@@ -23,7 +24,6 @@ Module Database_Log
             frm_Principal.st_Status.Text = "Aguarde... Verificando Database Log."
             Application.DoEvents()
 
-            Dim v_Objeto As New ADODB.Recordset
             Dim Tabela As String = ""
             ' Example: a business database "nGestao" gets the history database
             ' "nGestao_Historico_Dados".
@@ -239,7 +239,7 @@ Module Database_Log
                 ' SEL_LOG view, which must exist there.
                 CnBanco_Log.Execute("INSERT INTO DBO.TBL_LOG (CD_USUARIO, CD_LOG_EMPRESARIAL, DS_DATABASE_LOG,  " &
                                     "            CD_CHAVE_TABELA, CD_FORMULARIO, DS_FORMULARIO, DS_NOMEFORM, DT_LOG, DS_CAMPO, DS_DADOS_ATUAIS, DS_DADOS_ANTERIORES, DS_TABELA, DS_LOGIN)" & vbCrLf &
-                                    "SELECT                   CD_USUARIO, CD_LOG,        '" & Replace(CnBanco.DefaultDatabase, "'", "''") & "', CD_CHAVE_TABELA, CD_FORMULARIO, DS_FORMULARIO, DS_NOMEFORM, DT_LOG, DS_CAMPO, DS_DADOS_ATUAIS, DS_DADOS_ANTERIORES, DS_TABELA, DS_LOGIN FROM " & CnBanco.DefaultDatabase & ".DBO.SEL_LOG")
+                                    "SELECT                   CD_USUARIO, CD_LOG,        '" & Replace(CnBanco.DefaultDatabase, "'", "''") & "', CD_CHAVE_TABELA, CD_FORMULARIO, DS_FORMULARIO, DS_NOMEFORM, DT_LOG, DS_CAMPO, DS_DADOS_ATUAIS, DS_DADOS_ANTERIORES, DS_TABELA, DS_LOGIN FROM [" & Replace(CnBanco.DefaultDatabase, "]", "]]") & "].DBO.SEL_LOG")
 
             End If
             mRecordset_DB.Close()
@@ -248,6 +248,8 @@ Module Database_Log
 
             frm_Principal.Cursor = Cursors.Default
         Catch ex As Exception
+            frm_Principal.Cursor = Cursors.Default
+            If v_Objeto IsNot Nothing AndAlso v_Objeto.State = 1 Then v_Objeto.Close()
             Ds_Erros = Ds_Erros & "MÉTODO: " & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbCrLf &
                                                                                              "Falha ao Gerar Database Log - " & ex.Message & vbCrLf
         End Try

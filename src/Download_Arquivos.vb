@@ -19,7 +19,9 @@ Public Class Download_Arquivos
 
             frm_Principal.st_Status.Text = "Aguarde... Download arquivo [ " + Ds_Arquivo + " ]"
 
-            ' Assigning the WithEvents field moves the handlers to the new client.
+            ' Assigning the WithEvents field moves the handlers to the new client; the one it
+            ' replaces is released first.
+            WC.Dispose()
             WC = New WebClient()
             ' Returns immediately. Completion arrives in WC_DownloadFileCompleted.
             WC.DownloadFileAsync(New Uri(Ds_URL_Arquivo), Ds_Pasta_Baixar)
@@ -38,8 +40,11 @@ Public Class Download_Arquivos
     Private Sub WC_DownloadFileCompleted(ByVal SENDER As Object, ByVal E As AsyncCompletedEventArgs) _
     Handles WC.DownloadFileCompleted
 
-        ' Runs on success, failure or cancel alike.
+        ' Runs on success, failure or cancel alike. A failure is shown as Download_Assincrono
+        ' shows its own.
         WC.Dispose()
+        If E.Error IsNot Nothing Then MsgBox(E.Error.Message)
+        frm_Principal.st_Status.Text = "Pronto."
 
     End Sub
 

@@ -89,7 +89,7 @@ Module Extras_Log
 
                         Select Case rsLocal.Fields("DATA_TYPE").Value
 
-                            Case "varchar", "char"
+                            Case "varchar", "char", "nvarchar", "nchar", "binary"
 
                                 ' A length of -1 means MAX. For example, varchar with 50 becomes
                                 ' varchar(50), and with -1 becomes varchar(MAX).
@@ -267,7 +267,7 @@ Proxima:
                             StSql = StSql + "BEGIN " + vbCrLf
                             ' This check runs each time the trigger fires. A delete on a table
                             ' with no history copy still succeeds and copies nothing.
-                            StSql = StSql + "IF EXISTS(SELECT 'TRUE' FROM " & Ds_Database_Log & ".INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = '" & nomeTabela & "') " + vbCrLf
+                            StSql = StSql + "IF EXISTS(SELECT 'TRUE' FROM [" & Ds_Database_Log & "].INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = '" & nomeTabela & "') " + vbCrLf
                             StSql = StSql + "BEGIN " + vbCrLf
                             ' The explicit column list lets the history copy keep a different
                             ' column order. If the INSERT raises an error, for example because a
@@ -288,7 +288,7 @@ Proxima:
                             StSql = StSql + "BEGIN " + vbCrLf
                             StSql = StSql + "IF EXISTS (SELECT 'TRUE' FROM DELETED) " + vbCrLf
                             StSql = StSql + "BEGIN " + vbCrLf
-                            StSql = StSql + "IF EXISTS(SELECT 'TRUE' FROM " & Ds_Database_Log & ".INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = '" & nomeTabela & "') " + vbCrLf
+                            StSql = StSql + "IF EXISTS(SELECT 'TRUE' FROM [" & Ds_Database_Log & "].INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = '" & nomeTabela & "') " + vbCrLf
                             StSql = StSql + "BEGIN " + vbCrLf
                             ' This form is used only when no column names were found. SELECT *
                             ' works only while the history copy has exactly the same columns, in
@@ -335,6 +335,7 @@ Proxima:
                                         End If
 
                                     Catch ex As Exception
+                                        Ds_Erro = Ds_Erro & "MÉTODO: " & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbCrLf & frm_Principal.st_Status.Text & vbCrLf & ex.Message & vbCrLf
                                     End Try
 
                                 Case Else
@@ -364,7 +365,7 @@ Proxima:
                                         End If
 
                                     Catch ex As Exception
-
+                                        Ds_Erro = Ds_Erro & "MÉTODO: " & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbCrLf & frm_Principal.st_Status.Text & vbCrLf & ex.Message & vbCrLf
                                     End Try
 
                             End Select
@@ -386,7 +387,7 @@ Proxima:
                 Ds_Erro = Ds_Erro & "MÉTODO: " & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbCrLf & frm_Principal.st_Status.Text & vbCrLf & ex.Message & vbCrLf
             End Try
 
-            rsLocal.Close()
+            If rsLocal.State = 1 Then rsLocal.Close()
             rsLocal = Nothing
             ' Errors from this run are appended to the shared Ds_Erros_Database_Log with a
             ' trailing line break, even when Ds_Erro is empty.

@@ -214,6 +214,7 @@ Partial Module Gerar_Dados_Padrao
 
                 d_Recordset.Close()
                 d_Recordset = Nothing
+                l_Recordset.Close()
             End With
         Catch ex As Exception
             ' A failure here is appended to Ds_Erros instead of going to Trata_Erros. The step
@@ -223,8 +224,8 @@ Partial Module Gerar_Dados_Padrao
     End Sub
 
     ''' <summary>
-    ''' Copies remote nature entries whose code is missing locally. The code column is not written
-    ''' in the insert.
+    ''' Copies remote nature entries whose description is missing locally. The code column is not
+    ''' written in the insert, so the local code can differ from the remote one.
     ''' </summary>
     Private Sub Gerar_PEFIN_Naturezas()
         Try
@@ -270,10 +271,11 @@ Partial Module Gerar_Dados_Padrao
                         frm_Principal.st_Status.Text = "Aguarde... Verificando se Código PEFIN - Naturezas " & .Fields("CD_PEFIN_NATUREZA").Value & " Existe."
                         System.Windows.Forms.Application.DoEvents()
 
-                        ' The local recordset is a snapshot taken before the loop, so rows added
-                        ' here never count as existing. A remote code that appears twice is
-                        ' inserted twice.
-                        l_Recordset.Filter = "CD_PEFIN_NATUREZA = " & .Fields("CD_PEFIN_NATUREZA").Value
+                        ' Matched by description, since the insert below lets the local code be
+                        ' generated. The local recordset is a snapshot taken before the loop, so
+                        ' rows added here never count as existing. A remote description that
+                        ' appears twice is inserted twice.
+                        l_Recordset.Filter = "DS_NATUREZA = '" & Replace(.Fields("DS_NATUREZA").Value & "", "'", "''") & "'"
 
                         If l_Recordset.RecordCount <= 0 Then
 
@@ -289,6 +291,7 @@ Partial Module Gerar_Dados_Padrao
 
                 d_Recordset.Close()
                 d_Recordset = Nothing
+                l_Recordset.Close()
             End With
         Catch ex As Exception
             Ds_Erros &= "MÉTODO: " & System.Reflection.MethodBase.GetCurrentMethod.Name & vbNewLine & "Falha ao Atualizar Códigos PEFIN - Naturezas " & ex.Message & vbNewLine

@@ -128,7 +128,9 @@ Partial Module Gerar_Dados_Padrao
             Lnh_Arquivo_IBPT_NCM = New System.IO.StreamReader(Rq_Arquivo_IBPT_NCM)
             Ds_Arquivo_IBPT_NCM = Lnh_Arquivo_IBPT_NCM.ReadToEnd()
             Qt_Linhas_Arquivo_IBPT_NCM = CType(Ds_Arquivo_IBPT_NCM.Split(CType(vbCr, Char)).Length, Long)
-            ' The resource is opened again so that ReadLine starts from the first line.
+            ' The resource is opened again so that ReadLine starts from the first line. The first
+            ' reader, and its stream, are closed.
+            Lnh_Arquivo_IBPT_NCM.Close()
             Rq_Arquivo_IBPT_NCM = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("nAtualizador.IBPT.txt")
             Lnh_Arquivo_IBPT_NCM = New System.IO.StreamReader(Rq_Arquivo_IBPT_NCM)
             Ds_Linha_Arquivo_IBPT_NCM = Lnh_Arquivo_IBPT_NCM.ReadLine
@@ -174,6 +176,7 @@ Partial Module Gerar_Dados_Padrao
                     End With
                     Ds_Linha_Arquivo_IBPT_NCM = Lnh_Arquivo_IBPT_NCM.ReadLine
                 Loop
+                If Rst_Local.State = 1 Then Rst_Local.Close()
             End If
             Lnh_Arquivo_IBPT_NCM.Close()
             Lnh_Arquivo_IBPT_NCM = Nothing
@@ -210,6 +213,7 @@ Partial Module Gerar_Dados_Padrao
             Lnh_Arquivo_IBPT_NBS = New System.IO.StreamReader(Rq_Arquivo_IBPT_NBS)
             Ds_Arquivo_IBPT_NBS = Lnh_Arquivo_IBPT_NBS.ReadToEnd()
             Qt_Linhas_Arquivo_IBPT_NBS = CType(Ds_Arquivo_IBPT_NBS.Split(CType(vbCr, Char)).Length, Long)
+            Lnh_Arquivo_IBPT_NBS.Close()
             Rq_Arquivo_IBPT_NBS = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("nAtualizador.IBPT.txt")
             Lnh_Arquivo_IBPT_NBS = New System.IO.StreamReader(Rq_Arquivo_IBPT_NBS)
             Ds_Linha_Arquivo_IBPT_NBS = Lnh_Arquivo_IBPT_NBS.ReadLine
@@ -248,6 +252,7 @@ Partial Module Gerar_Dados_Padrao
                     End With
                     Ds_Linha_Arquivo_IBPT_NBS = Lnh_Arquivo_IBPT_NBS.ReadLine
                 Loop
+                If Rst_Local.State = 1 Then Rst_Local.Close()
             End If
             Lnh_Arquivo_IBPT_NBS.Close()
             Lnh_Arquivo_IBPT_NBS = Nothing

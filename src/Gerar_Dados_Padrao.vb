@@ -488,7 +488,7 @@ Partial Module Gerar_Dados_Padrao
 
             '--------------------------------------------------
             Call Excluir_Index(False, "TBL_COMPRAS_NOTAFISCAL_ENTRADA", "IDQ_TBL_COMPRAS_NOTAFISCAL_ENTRADA_CD_EMPRESA_CD_ENTRADA_DT_ENTRADA")
-            Call Excluir_Index(False, "TBL_PDV_ITENS", "IDQ_TBL_PDV_ITENS_X_CANCELADO_CD_PDV>")
+            Call Excluir_Index(False, "TBL_PDV_ITENS", "IDQ_TBL_PDV_ITENS_X_CANCELADO_CD_PDV")
 
             Call Excluir_Index(False, "TBL_MATERIAIS_KARDEX_ESTOQUE", "IDA_CD_EMPRESA_CD_FILIAL_CD_MATERIAL_DT_LANCAMENTO")
             Call Excluir_Index(False, "TBL_MATERIAIS_KARDEX_ESTOQUE", "IDA_CD_MATERIAL")
@@ -514,6 +514,7 @@ Partial Module Gerar_Dados_Padrao
 
             ' This is reached only by an exception that no inner Catch handled. Steps after the
             ' failing point are then skipped.
+            Cursor.Current = Cursors.Default
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, True)
 
         End Try

@@ -2,6 +2,7 @@ Module Load_Views_Criptografadas
 
     Public Sub q()
 
+        Dim qrData As ADODB.Recordset = New ADODB.RecordsetClass
         Try
 
             ' Each step owns the next grid row. That row must already exist, or the index throws
@@ -17,7 +18,6 @@ Module Load_Views_Criptografadas
 
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-            Dim qrData As ADODB.Recordset = New ADODB.RecordsetClass
             Dim ds_SQL As String = ""
 
             With qrData
@@ -111,6 +111,9 @@ Module Load_Views_Criptografadas
             frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).Cells("Descricao_DB").Value = "OK. Carregando Views Gerais do Banco de Dados."
 
         Catch ex As Exception
+            ' The recordset and the wait cursor are released on failure too.
+            If qrData IsNot Nothing AndAlso qrData.State = 1 Then qrData.Close()
+            System.Windows.Forms.Cursor.Current = Cursors.Default
             Dim r_Msg As String = ex.Message & vbCrLf _
                    & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name
             Call Trata_Erros(r_Msg, True)

@@ -1174,7 +1174,7 @@ Module Procedures
 
             Dim Tipo_Local As String = Rst.Fields("DATA_TYPE").Value
             Select Case Tipo_Local
-                Case "varchar", "char"
+                Case "varchar", "char", "nvarchar", "nchar", "binary"
                     Tipo_Local = Tipo_Local & "(" & IIf(Rst.Fields("CHARACTER_MAXIMUM_LENGTH").Value > 0, Rst.Fields("CHARACTER_MAXIMUM_LENGTH").Value, "MAX") & ")"
                 Case "varbinary"
                     Tipo_Local = Tipo_Local & "(MAX)"
@@ -1283,6 +1283,7 @@ Module Procedures
                 sw = Nothing
             Catch
             End Try
+            Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, True)
         End Try
 
     End Sub
@@ -1411,10 +1412,12 @@ Module Procedures
                         If Not System.IO.Directory.Exists(My.Computer.FileSystem.SpecialDirectories.Desktop & "\Mivorio Empresarial") Then
                             MsgBox("Não Foi Possível Atualizar os Atalhos do Sistema!" & vbNewLine &
                                     "Diretorio [Mivorio Empresarial] não Localizado na Área de Trabalho!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                            .Close()
                             Exit Sub
                         ElseIf Not System.IO.File.Exists(Variaveis.Diretorio_nMivorio & "\nMivorioEmpresarial.exe") Then
                             MsgBox("Não Foi Possível Atualizar os Atalhos do Sistema!" & vbNewLine &
                                   "Arquivo [nMivorioEmpresarial.exe] não Localizado.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                            .Close()
                             Exit Sub
                         End If
 
@@ -1667,7 +1670,7 @@ Module Procedures
             frm_Principal.st_Status.Text = "Pronto."
         Catch ex As Exception
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name)
-            Return 0
+            Return ""
         End Try
 
         Return X_Ds_Nome_Servidor
@@ -1783,12 +1786,14 @@ Module Procedures
                 frm_Principal.st_Status.Text = "Aguarde... Fazendo Backup " & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Descricao & "."
                 Application.DoEvents()
 
-                Dim X_Files() As String = Directory.GetFiles(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup)
+                ' The subfolders too, since the whole folder is deleted below.
+                Dim X_Files() As String = Directory.GetFiles(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup, "*", SearchOption.AllDirectories)
                 For i As Integer = 0 To UBound(X_Files)
 
                     ' armazena o nome do arquivo sem o caminho da pasta de origem
                     X_Ds_Cnh_Update_File = Split(X_Files(i).ToString(), Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup)(1)
 
+                    Directory.CreateDirectory(Path.GetDirectoryName(Variaveis.Diretorio_Backup & "\" & Variaveis.Ds_Versao_Anterior_Principal_EXE & "\" & Variaveis.Dt_Atual_Servidor & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup & X_Ds_Cnh_Update_File))
                     File.Copy(X_Files(i), Variaveis.Diretorio_Backup & "\" & Variaveis.Ds_Versao_Anterior_Principal_EXE & "\" & Variaveis.Dt_Atual_Servidor & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup & X_Ds_Cnh_Update_File)
 
                 Next
@@ -1872,10 +1877,10 @@ Module Procedures
         Dim Rst As ADODB.Recordset = New ADODB.RecordsetClass()
         retornarValorConsulta = ValorPadrao
         Try
-            Sql = Sql.ToUpper()
-            Dim pos As Long = Sql.IndexOf("FROM")
+            ' Found without changing the case of the text, so its literals stay as written.
+            Dim pos As Long = Sql.ToUpper().IndexOf("FROM")
             Dim Col = Sql.Substring(0, CInt(pos - 1)).Trim
-            If Not Col.Contains(" AS RETORNO") Then Sql = String.Format("{0} AS RETORNO {1}", Col, Sql.Substring(CInt(pos)))
+            If Not Col.ToUpper().Contains(" AS RETORNO") Then Sql = String.Format("{0} AS RETORNO {1}", Col, Sql.Substring(CInt(pos)))
 
             With Rst
                 .ActiveConnection = CnBanco

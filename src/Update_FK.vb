@@ -41,8 +41,12 @@ Module Update_FK
                 If qrData_FK.State = 1 Then qrData_FK.Close()
                 ' The query returns one row per key column, pairing child and parent columns by
                 ' ORDINAL_POSITION. A key over two columns therefore returns two rows with the
-                ' same FK_NOME. Quotes are doubled to keep the table name inside the literal.
-                ds_SQL_FK = "SELECT TBL_FILHO.CONSTRAINT_NAME AS 'FK_NOME', TBL_FILHO.TABLE_NAME AS 'TBL_FILHO', TBL_PAI.TABLE_NAME AS 'TBL_PAI', TBL_FILHO.COLUMN_NAME AS 'TBL_FILHO_COLUNA', TBL_PAI.COLUMN_NAME AS 'TBL_PAI_COLUNA' FROM INFORMATION_SCHEMA.REFERENTIAL_CONSTRAINTS CHAVE JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE TBL_FILHO ON TBL_FILHO.CONSTRAINT_CATALOG = CHAVE.CONSTRAINT_CATALOG AND TBL_FILHO.CONSTRAINT_SCHEMA = CHAVE.CONSTRAINT_SCHEMA AND TBL_FILHO.CONSTRAINT_NAME = CHAVE.CONSTRAINT_NAME JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE TBL_PAI ON TBL_PAI.CONSTRAINT_CATALOG = CHAVE.UNIQUE_CONSTRAINT_CATALOG AND TBL_PAI.CONSTRAINT_SCHEMA = CHAVE.UNIQUE_CONSTRAINT_SCHEMA AND TBL_PAI.CONSTRAINT_NAME = CHAVE.UNIQUE_CONSTRAINT_NAME AND TBL_PAI.ORDINAL_POSITION = TBL_FILHO.ORDINAL_POSITION WHERE TBL_FILHO.TABLE_NAME = '" & Replace(vetor_Tabela(i), "'", "''") & "'"
+                ' same FK_NOME. Each row also carries the key's whole column lists, in order, so
+                ' the first row creates the whole key and the existence check skips the others.
+                ' Quotes are doubled to keep the table name inside the literal.
+                ds_SQL_FK = "SELECT TBL_FILHO.CONSTRAINT_NAME AS 'FK_NOME', TBL_FILHO.TABLE_NAME AS 'TBL_FILHO', TBL_PAI.TABLE_NAME AS 'TBL_PAI', TBL_FILHO.COLUMN_NAME AS 'TBL_FILHO_COLUNA', TBL_PAI.COLUMN_NAME AS 'TBL_PAI_COLUNA', " &
+                    "STUFF((SELECT ', [' + K.COLUMN_NAME + ']' FROM INFORMATION_SCHEMA.KEY_COLUMN_USAGE K WHERE K.CONSTRAINT_SCHEMA = TBL_FILHO.CONSTRAINT_SCHEMA AND K.CONSTRAINT_NAME = TBL_FILHO.CONSTRAINT_NAME ORDER BY K.ORDINAL_POSITION FOR XML PATH('')), 1, 2, '') AS 'TBL_FILHO_COLUNAS', " &
+                    "STUFF((SELECT ', [' + K.COLUMN_NAME + ']' FROM INFORMATION_SCHEMA.KEY_COLUMN_USAGE K WHERE K.CONSTRAINT_SCHEMA = TBL_PAI.CONSTRAINT_SCHEMA AND K.CONSTRAINT_NAME = TBL_PAI.CONSTRAINT_NAME ORDER BY K.ORDINAL_POSITION FOR XML PATH('')), 1, 2, '') AS 'TBL_PAI_COLUNAS' FROM INFORMATION_SCHEMA.REFERENTIAL_CONSTRAINTS CHAVE JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE TBL_FILHO ON TBL_FILHO.CONSTRAINT_CATALOG = CHAVE.CONSTRAINT_CATALOG AND TBL_FILHO.CONSTRAINT_SCHEMA = CHAVE.CONSTRAINT_SCHEMA AND TBL_FILHO.CONSTRAINT_NAME = CHAVE.CONSTRAINT_NAME JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE TBL_PAI ON TBL_PAI.CONSTRAINT_CATALOG = CHAVE.UNIQUE_CONSTRAINT_CATALOG AND TBL_PAI.CONSTRAINT_SCHEMA = CHAVE.UNIQUE_CONSTRAINT_SCHEMA AND TBL_PAI.CONSTRAINT_NAME = CHAVE.UNIQUE_CONSTRAINT_NAME AND TBL_PAI.ORDINAL_POSITION = TBL_FILHO.ORDINAL_POSITION WHERE TBL_FILHO.TABLE_NAME = '" & Replace(vetor_Tabela(i), "'", "''") & "'"
                 qrData_FK.Open(ds_SQL_FK, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
 
                 ds_SQL_FK = String.Empty
@@ -67,7 +71,7 @@ Module Update_FK
                                 ' if they break the reference. The error is logged and the loop
                                 ' moves on.
                                 sql += "ALTER TABLE [dbo].[" & vetor_Tabela(i) & "] WITH CHECK " & vbCrLf
-                                sql += "ADD CONSTRAINT [" & ls_Fk & "] FOREIGN KEY ([" & .Fields("TBL_FILHO_COLUNA").Value & "]) REFERENCES [dbo].[" & .Fields("TBL_PAI").Value & "] ([" & .Fields("TBL_PAI_COLUNA").Value & "]) ON UPDATE NO ACTION ON DELETE NO ACTION" & vbCrLf
+                                sql += "ADD CONSTRAINT [" & ls_Fk & "] FOREIGN KEY (" & .Fields("TBL_FILHO_COLUNAS").Value & ") REFERENCES [dbo].[" & .Fields("TBL_PAI").Value & "] (" & .Fields("TBL_PAI_COLUNAS").Value & ") ON UPDATE NO ACTION ON DELETE NO ACTION" & vbCrLf
 
                                 Try
 
@@ -99,7 +103,7 @@ Module Update_FK
 
             Next
 
-            qrData_FK.Close()
+            If qrData_FK.State = 1 Then qrData_FK.Close()
             qrData_FK = Nothing
 
             ' Collected SQL errors are appended to ds_Erros once, after all tables.

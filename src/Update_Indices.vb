@@ -41,14 +41,15 @@ Module Update_Indices
 
                     If qrData_Indice.State = 1 Then qrData_Indice.Close()
                     ' This returns the table's nonclustered indexes except primary keys; indexes
-                    ' behind unique constraints are included. FOR XML PATH('') joins column names
-                    ' as "a, b, ". LEN ignores the trailing space and gives 5, and SUBSTRING from
-                    ' 0 for 5 keeps "a, b". ISNULL turns an index with no such columns into ''.
+                    ' behind unique constraints are included. FOR XML PATH('') joins the key
+                    ' columns with their direction as "a] ASC, b] DESC, " and the included ones as
+                    ' "a, b, ". LEN ignores the trailing space, so SUBSTRING from 0 drops the last
+                    ' ", ". ISNULL turns an index with no such columns into ''.
                     ds_SQL_Indice = "SELECT ESQUEMA.NAME AS [SCHEMA], TABELA.NAME AS [TABLE], INDICE.[TYPE_DESC], INDICE.[IS_PRIMARY_KEY], INDICE.[IS_UNIQUE], INDICE.[IS_UNIQUE_CONSTRAINT], ISNULL(INDICE.NAME, '') AS [INDEX], ISNULL(SUBSTRING(COLUNA.[INDEXED], 0, LEN(COLUNA.[INDEXED])), '') AS [INDEXED], ISNULL(SUBSTRING(COLUNA.[INCLUDED], 0, LEN(COLUNA.[INCLUDED])), '') AS [INCLUDED], ISNULL(INDICE.FILTER_DEFINITION, '') AS [FILTERED] " & vbCrLf &
                      "FROM SYS.SCHEMAS ESQUEMA INNER JOIN SYS.TABLES TABELA ON ESQUEMA.[SCHEMA_ID] = TABELA.[SCHEMA_ID] INNER JOIN SYS.INDEXES INDICE ON TABELA.[OBJECT_ID] = INDICE.[OBJECT_ID] " & vbCrLf &
                      "CROSS APPLY ( " & vbCrLf &
                          "SELECT ( " & vbCrLf &
-                             "SELECT COLUNA.NAME + ', ' " & vbCrLf &
+                             "SELECT COLUNA.NAME + CASE WHEN INDICE_COLUNA.[IS_DESCENDING_KEY] = 1 THEN '] DESC' ELSE '] ASC' END + ', ' " & vbCrLf &
                              "FROM SYS.COLUMNS COLUNA " & vbCrLf &
                              "INNER JOIN SYS.INDEX_COLUMNS INDICE_COLUNA " & vbCrLf &
                              "ON COLUNA.[OBJECT_ID] = INDICE_COLUNA.[OBJECT_ID] " & vbCrLf &
@@ -93,18 +94,19 @@ Module Update_Indices
                                 lin = Busca_Count("SYS.INDEXES", "SYS.INDEXES.NAME = '" & Replace(ls_Indice, "'", "''") & "' AND OBJECT_ID('" & Replace(vetor_Tabela(j), "'", "''") & "') = OBJECT_ID", pUpdate_Opcoes.Conexao_Local)
 
                                 Dim indexed As String = qrData_Indice.Fields("INDEXED").Value
-                                ' "a, b" splits into "a" and " b". These are trimmed and rebuilt
-                                ' as "[a] ASC,[b] ASC" once Mid drops the last comma. A single
-                                ' column becomes "[a] ASC ". Every key column is emitted as ASC.
+                                ' "a] ASC, b] DESC" splits into "a] ASC" and " b] DESC". These are
+                                ' trimmed and rebuilt as "[a] ASC,[b] DESC" once Mid drops the last
+                                ' comma. A single column becomes "[a] ASC ". Each key column keeps
+                                ' its remote direction.
                                 Dim array As String() = Split(indexed, ",")
                                 If array.Length > 1 Then
                                     indexed = ""
                                     For k As Long = 0 To (array.Length - 1)
-                                        indexed = indexed & "[" & Trim(array(k)) & "] ASC,"
+                                        indexed = indexed & "[" & Trim(array(k)) & ","
                                     Next
                                     indexed = Mid(indexed, 1, Len(indexed) - 1)
                                 Else
-                                    indexed = "[" & qrData_Indice.Fields("INDEXED").Value & "] ASC "
+                                    indexed = "[" & qrData_Indice.Fields("INDEXED").Value & " "
                                 End If
 
                                 frm_principal.st_Status.Text = "Aguarde... Criando Indíces [" & ls_Indice & "]."
@@ -166,7 +168,7 @@ Module Update_Indices
 
             Next
 
-            qrData_Indice.Close()
+            If qrData_Indice.State = 1 Then qrData_Indice.Close()
             qrData_Indice = Nothing
 
             ' Collected SQL errors are appended to ds_Erros once, after all tables.

@@ -52,11 +52,13 @@ Module Update_PK
                                    " INFORMATION_SCHEMA.TABLE_CONSTRAINTS.TABLE_NAME," &
                                    " INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_NAME," &
                                    " INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_TYPE," &
-                                   " INFORMATION_SCHEMA.KEY_COLUMN_USAGE.COLUMN_NAME" &
+                                   " INFORMATION_SCHEMA.KEY_COLUMN_USAGE.COLUMN_NAME," &
+                                   " INFORMATION_SCHEMA.KEY_COLUMN_USAGE.ORDINAL_POSITION" &
                                    " FROM INFORMATION_SCHEMA.TABLE_CONSTRAINTS" &
                                    " INNER JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE ON INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_NAME = INFORMATION_SCHEMA.KEY_COLUMN_USAGE.CONSTRAINT_NAME" &
                                    " WHERE INFORMATION_SCHEMA.TABLE_CONSTRAINTS.TABLE_NAME = '" & Replace(Variaveis.Vetor_Tabela(Nr_Pos), "'", "''") & "' AND" &
-                                   " INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_TYPE = 'PRIMARY KEY'"
+                                   " INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_TYPE = 'PRIMARY KEY'" &
+                                   " ORDER BY INFORMATION_SCHEMA.KEY_COLUMN_USAGE.ORDINAL_POSITION"
 
                     .Open(Ds_Select_DB, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
 
@@ -81,7 +83,7 @@ Module Update_PK
                             Ds_Sql_PK &= "(" & vbCrLf
 
                             ' The cursor has not moved since the first row was read, so every key
-                            ' column is included, in the order the rows come back.
+                            ' column is included, in the key's own column order.
                             While Not .EOF
                                 Ds_Sql_PK &= "[" & Replace(CStr(.Fields("COLUMN_NAME").Value), "]", "]]") & "] ASC,"
                                 .MoveNext()
@@ -109,7 +111,7 @@ Module Update_PK
 
                 Next
 
-                .Close()
+                If .State = 1 Then .Close()
                 rs = Nothing
                 Variaveis.Ds_Erros &= Str_Erros & vbCrLf
 

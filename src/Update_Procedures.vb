@@ -55,6 +55,9 @@ Module Update_Procedures
                         While Rotina(0) = Chr(13) Or Rotina(0) = Chr(10)
                             Rotina = Rotina.Substring(1, Rotina.Length - 1)
                         End While
+                        ' Blanks and comments before CREATE are dropped too, so the Mid below cuts
+                        ' the keyword itself.
+                        Rotina = System.Text.RegularExpressions.Regex.Replace(Rotina, "^(\s|--[^\n]*|/\*[\s\S]*?\*/)+", "")
 
                         If Qtd_Regs > 0 Then
                             ' Mid from position 7 drops the 6 letters of "CREATE". Example:
@@ -71,7 +74,7 @@ Module Update_Procedures
                 End Try
             Next
 
-            mRecordset.Close()
+            If mRecordset.State = 1 Then mRecordset.Close()
             mRecordset = Nothing
 
             frm_Principal.st_Status.Text = "Aguarde... Atualizando Status de Novidades."

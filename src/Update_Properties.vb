@@ -63,10 +63,9 @@ Module Update_Properties
                                 frm_Principal.st_Status.Text = "Aguarde ... Atualizando Properties  - " + Variaveis.Vetor_Tabela(Nr_Pos)
                                 Application.DoEvents()
 
-                                ' The check matches the description text and table name, not the
-                                ' column. A column is skipped when any column of that table
-                                ' already holds identical text locally.
-                                vCount = Busca_Count("SYS.EXTENDED_PROPERTIES", "VALUE = '" & Replace(CStr(.Fields("DESCRICAO").Value), "'", "''") & "' AND OBJECT_NAME(MAJOR_ID) = '" & Replace(Variaveis.Vetor_Tabela(Nr_Pos), "'", "''") & "'", pUpdate_Opcoes.Conexao_Local)
+                                ' The check matches the description text on this table's column, so
+                                ' a column is skipped only when it already holds that text locally.
+                                vCount = Busca_Count("SYS.EXTENDED_PROPERTIES", "VALUE = '" & Replace(CStr(.Fields("DESCRICAO").Value), "'", "''") & "' AND OBJECT_NAME(MAJOR_ID) = '" & Replace(Variaveis.Vetor_Tabela(Nr_Pos), "'", "''") & "' AND MINOR_ID = COLUMNPROPERTY(MAJOR_ID, '" & Replace(CStr(.Fields("NOME_COLUNA").Value), "'", "''") & "', 'ColumnId')", pUpdate_Opcoes.Conexao_Local)
 
                                 frm_Principal.st_Status.Text = "Aguarde... Criando Propriedades ."
                                 Application.DoEvents()
@@ -97,7 +96,7 @@ Module Update_Properties
 
                 Next
 
-                .Close()
+                If .State = 1 Then .Close()
                 rs = Nothing
 
                 ' A line break is appended even when no errors occurred.

@@ -145,7 +145,7 @@ Module Update_Triggers
                     ' In the report, they therefore appear after errors from this phase.
                     Ds_Erros += "MÉTODO HABILITAR TRIGGER: " & MethodBase.GetCurrentMethod().Name & vbNewLine & ex.Message & vbNewLine
                 End Try
-                .Close()
+                If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
                 vTabelas = Nothing
             End With
 

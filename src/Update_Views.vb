@@ -79,6 +79,8 @@ Module Update_Views
                         While vScriptUpdate.Chars(0) = vbCr Or vScriptUpdate.Chars(0) = vbLf
                             vScriptUpdate = vScriptUpdate.Substring(1, vScriptUpdate.Length - 1)
                         End While
+                        ' Blanks and comments before CREATE are dropped too.
+                        vScriptUpdate = System.Text.RegularExpressions.Regex.Replace(vScriptUpdate, "^(\s|--[^\n]*|/\*[\s\S]*?\*/)+", "")
 
                         frm_Principal.st_Status.Text = "Aguarde ... Atualizando Tabela Views  - " & Vetor_View(i)
                         If vCount > 0 Then
@@ -106,7 +108,7 @@ Module Update_Views
 
             Next
 
-            vRs.Close()
+            If vRs.State = 1 Then vRs.Close()
             vRs = Nothing
 
             Ds_Erros = Ds_Erros & vTrataErro & vbCrLf
@@ -197,8 +199,8 @@ Module Update_Views
                         ' SCHEMABINDING is removed and folded into the encryption clause. For
                         ' example, "CREATE VIEW dbo.V1 WITH SCHEMABINDING AS" ends as "CREATE VIEW
                         ' dbo.V1 WITH ENCRYPTION, SCHEMABINDING AS", with line breaks and spaces
-                        ' around the options.
-                        If vScriptUpdate.IndexOf("SCHEMABINDING") >= 0 Then
+                        ' around the options. A header the patterns above missed keeps its own.
+                        If vScriptUpdate.IndexOf("SCHEMABINDING") >= 0 AndAlso vScriptUpdate.IndexOf(" WITH ENCRYPTION ") >= 0 Then
 
                             vScriptUpdate = Replace(vScriptUpdate, "WITH SCHEMABINDING", "")
                             vScriptUpdate = Replace(vScriptUpdate, "WITH ENCRYPTION", "WITH ENCRYPTION, SCHEMABINDING")
@@ -286,9 +288,9 @@ Module Update_Views
 
                                 ' Lists the view's non-primary-key clustered indexes on the remote
                                 ' database, with key and included columns joined by FOR XML
-                                ' PATH(''). SUBSTRING(x, 0, LEN(x)) trims the trailing ", ". LEN
-                                ' ignores trailing spaces, so "A, B, " has length 5 and the result
-                                ' is "A, B".
+                                ' PATH(''), each key column with its direction ("A] ASC, B] DESC, ").
+                                ' SUBSTRING(x, 0, LEN(x)) trims the trailing ", ". LEN ignores
+                                ' trailing spaces, so "A, B, " has length 5 and the result is "A, B".
                                 vSql = "SELECT ESQUEMA.NAME AS [SCHEMA], " & _
                                         "TABELA.NAME AS [TABLE], " & _
                                         "INDICE.[TYPE_DESC], " & _
@@ -306,7 +308,7 @@ Module Update_Views
                                         "ON TABELA.[OBJECT_ID] = INDICE.[OBJECT_ID] " & vbCrLf & _
                                 "CROSS APPLY ( " & vbCrLf & _
                                     "SELECT ( " & vbCrLf & _
-                                        "SELECT COLUNA.NAME + ', ' " & vbCrLf & _
+                                        "SELECT COLUNA.NAME + CASE WHEN INDICE_COLUNA.[IS_DESCENDING_KEY] = 1 THEN '] DESC' ELSE '] ASC' END + ', ' " & vbCrLf & _
                                         "FROM SYS.COLUMNS COLUNA " & vbCrLf & _
                                         "INNER JOIN SYS.INDEX_COLUMNS INDICE_COLUNA " & vbCrLf & _
                                             "ON COLUNA.[OBJECT_ID] = INDICE_COLUNA.[OBJECT_ID] " & vbCrLf & _
@@ -350,19 +352,19 @@ Module Update_Views
                                         vCount = Busca_Count("SYS.INDEXES", "SYS.INDEXES.NAME = '" & Replace(vIndice, "'", "''") & "' AND OBJECT_ID('" & Replace(Vetor_View_Full_Text(i), "'", "''") & "') = OBJECT_ID", pUpdate_Opcoes.Conexao_Local)
 
                                         Dim vIndice_Colunas As String = vRs.Fields("INDEXED").Value
-                                        ' For example, "A, B" becomes "[A] ASC,[B] ASC", and a
-                                        ' single column "A" becomes "[A] ASC ". Every key column
-                                        ' is written as ASC.
+                                        ' For example, "A] ASC, B] DESC" becomes "[A] ASC,[B] DESC",
+                                        ' and a single column "A] ASC" becomes "[A] ASC ". Each key
+                                        ' column keeps its remote direction.
                                         Dim vArray_Colunas = Split(vIndice_Colunas, ",")
                                         Dim vContador_Coluna As Long
                                         If vArray_Colunas.Length > 1 Then
                                             vIndice_Colunas = ""
                                             For vContador_Coluna = 0 To vArray_Colunas.Length - 1
-                                                vIndice_Colunas = vIndice_Colunas & "[" & Trim(vArray_Colunas(vContador_Coluna)) & "] ASC" & ","
+                                                vIndice_Colunas = vIndice_Colunas & "[" & Trim(vArray_Colunas(vContador_Coluna)) & ","
                                             Next
                                             vIndice_Colunas = Mid(vIndice_Colunas, 1, Len(vIndice_Colunas) - 1)
                                         Else
-                                            vIndice_Colunas = "[" & vRs.Fields("INDEXED").Value & "] ASC "
+                                            vIndice_Colunas = "[" & vRs.Fields("INDEXED").Value & " "
                                         End If
 
                                         frm_Principal.st_Status.Text = "Aguarde... Criando Indíces [" & vIndice & "]."

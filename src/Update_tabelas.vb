@@ -212,7 +212,7 @@ Module Update_Tabelas
 
             Next
 
-            rsTABELA.Close()
+            If rsTABELA.State = 1 Then rsTABELA.Close()
             rsTABELA = Nothing
 
             ' ds_erro is appended even when it is empty, which adds a blank line to Ds_Erros.

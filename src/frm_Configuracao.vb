@@ -25,8 +25,10 @@ Public Class frm_Configuracao
             ' This is filled before the file check, so the hidden label has text even when no
             ' config exists.
             lblUltimaCompilação.Text = teste.GetLinkerTime(System.Reflection.Assembly.GetExecutingAssembly, Nothing)
-            ' With no file this exits before the default below is applied. Both combos stay at -1,
-            ' and a first save writes -1 to both.
+            ' Both combos start on their first entry, so a first save, with no file yet, never
+            ' writes -1.
+            cmb_VersaoDownload.SelectedIndex = 0
+            cmb_InstalacaoPDVStandaloneClient.SelectedIndex = 0
             If File.Exists(My.Application.Info.DirectoryPath & "\config_atualizador.xml") = False Then Exit Sub
             Dim xmlDoc As New XmlDocument
             xmlDoc.Load(My.Application.Info.DirectoryPath & "\config_atualizador.xml")
@@ -62,8 +64,7 @@ Public Class frm_Configuracao
                 Catch ex As Exception
                 End Try
             End If
-            ' This falls back to the first entry (Oficial/Produção) when the file lacked or
-            ' rejected the value. The PDV combo gets no such default.
+            ' This falls back to the first entry (Oficial/Produção) when the file held -1.
             If cmb_VersaoDownload.SelectedIndex = -1 Then
                 cmb_VersaoDownload.SelectedIndex = 0
             End If
@@ -85,24 +86,22 @@ Public Class frm_Configuracao
         Try
             If File.Exists(My.Application.Info.DirectoryPath & "\config_atualizador.xml") = False Then
                 ' This writes the full 8-element layout in the exact order Load reads by position.
+                ' The texts are escaped, so "&" or "<" in an address stays readable XML.
                 Dim wSW As StreamWriter = File.CreateText(My.Application.Info.DirectoryPath & "\config_atualizador.xml")
                 wSW.WriteLine("<?xml version=""1.0"" encoding=""utf-8""?>")
                 wSW.WriteLine("<config>")
                 wSW.WriteLine("<config_padrao>")
-                wSW.WriteLine("<url>" & TirarAcento(txt_URL.Text) & "</url>")
-                wSW.WriteLine("<dir_nMivorioEmpresarial>" & TirarAcento(txt_DirMivorio.Text) & "</dir_nMivorioEmpresarial>")
-                wSW.WriteLine("<dir_backup_nMivorioEmpresarial>" & TirarAcento(txt_DirBackup_Mivorio.Text) & "</dir_backup_nMivorioEmpresarial>")
+                wSW.WriteLine("<url>" & Security.SecurityElement.Escape(TirarAcento(txt_URL.Text)) & "</url>")
+                wSW.WriteLine("<dir_nMivorioEmpresarial>" & Security.SecurityElement.Escape(TirarAcento(txt_DirMivorio.Text)) & "</dir_nMivorioEmpresarial>")
+                wSW.WriteLine("<dir_backup_nMivorioEmpresarial>" & Security.SecurityElement.Escape(TirarAcento(txt_DirBackup_Mivorio.Text)) & "</dir_backup_nMivorioEmpresarial>")
                 wSW.WriteLine("<versao_atual>1.00</versao_atual>")
                 wSW.WriteLine("<dir_versoes>versoes</dir_versoes>")
-                wSW.WriteLine("<url_rede>" & TirarAcento(txt_URL_Rede_Local.Text) & "</url_rede>")
+                wSW.WriteLine("<url_rede>" & Security.SecurityElement.Escape(TirarAcento(txt_URL_Rede_Local.Text)) & "</url_rede>")
                 wSW.WriteLine("<origemversao>" & cmb_VersaoDownload.SelectedIndex & "</origemversao>")
                 wSW.WriteLine("<instacaoclientPDVStandalone>" & cmb_InstalacaoPDVStandaloneClient.SelectedIndex & "</instacaoclientPDVStandalone>")
                 wSW.WriteLine("</config_padrao>")
                 wSW.WriteLine("</config>")
                 wSW.Close()
-                ' This branch leaves Origem_Versoes and InstacaoPDVStandaloneClient unchanged;
-                ' only the existing-file branch sets them.
-                Me.Close()
             Else
                 Dim Path As String = My.Application.Info.DirectoryPath & "\config_atualizador.xml"
                 Dim xmlDoc As New XmlDocument
@@ -150,12 +149,13 @@ Public Class frm_Configuracao
                     xmlDoc.Save(Path)
 
                 End If
-                ' These publish the choices to the rest of the program without rereading the XML.
-                Origem_Versoes = cmb_VersaoDownload.SelectedIndex
-                InstacaoPDVStandaloneClient = cmb_InstalacaoPDVStandaloneClient.SelectedIndex
-
-                Me.Close()
             End If
+            ' These publish the choices to the rest of the program without rereading the XML,
+            ' whether the file was just created or updated.
+            Origem_Versoes = cmb_VersaoDownload.SelectedIndex
+            InstacaoPDVStandaloneClient = cmb_InstalacaoPDVStandaloneClient.SelectedIndex
+
+            Me.Close()
 
         Catch ex As Exception
             Call Trata_Erros(ex.Message + vbCrLf + "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod().Name, True)

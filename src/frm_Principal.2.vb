@@ -629,6 +629,7 @@ Partial Public Class frm_Principal
                     ' files are listed.
                     MsgBox("VERSÃO NÃO DISPONÍVEL NO BANCO DE DADOS!" & vbNewLine & "Versão Solicitada: " & Variaveis.Ds_Versao_Atual_Database, vbExclamation, My.Application.Info.Title)
                 End If
+                If .State = 1 Then .Close()
             End With
             Rst_Cont = Nothing
 

@@ -158,16 +158,23 @@ Partial Public Class frm_Principal
 
         Call CriarArquivosOlds(True)
 
-        If X_Rede_Local.Checked Then
-            If File.Exists(Variaveis.Url_Rede_Local & "nAtualizador.zip") Then
-                WC.DownloadFile(Variaveis.Url_Rede_Local & "nAtualizador.zip", (Variaveis.Diretorio_nMivorio & "\nAtualizador.zip"))
+        Try
+            If X_Rede_Local.Checked Then
+                If File.Exists(Variaveis.Url_Rede_Local & "nAtualizador.zip") Then
+                    WC.DownloadFile(Variaveis.Url_Rede_Local & "nAtualizador.zip", (Variaveis.Diretorio_nMivorio & "\nAtualizador.zip"))
+                Else
+                    MsgBox("ARQUIVO COMPARTILHADO NÃO LOCALIZADO!" & vbNewLine & "Arquivo: " & Variaveis.Url_Rede_Local & "nAtualizador.zip" & vbNewLine & vbNewLine & "ATUALIZAÇÃO NÃO DE SER REALIZADA..." & vbNewLine & "VERIFIQUE AS CONFIGURAÇÕES DE ATUALIZAÇÃO VIA REDE!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                    Call RestaurarArquivosOld(True)
+                    Exit Sub
+                End If
             Else
-                MsgBox("ARQUIVO COMPARTILHADO NÃO LOCALIZADO!" & vbNewLine & "Arquivo: " & Variaveis.Url_Rede_Local & "nAtualizador.zip" & vbNewLine & vbNewLine & "ATUALIZAÇÃO NÃO DE SER REALIZADA..." & vbNewLine & "VERIFIQUE AS CONFIGURAÇÕES DE ATUALIZAÇÃO VIA REDE!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
-                Exit Sub
+                WC.DownloadFile(Variaveis.Url_Remota & "nAtualizador.zip", (Variaveis.Diretorio_nMivorio & "\nAtualizador.zip"))
             End If
-        Else
-            WC.DownloadFile(Variaveis.Url_Remota & "nAtualizador.zip", (Variaveis.Diretorio_nMivorio & "\nAtualizador.zip"))
-        End If
+        Catch
+            ' Nothing was downloaded: the program files renamed to _OLD take their names back.
+            Call RestaurarArquivosOld(True)
+            Throw
+        End Try
 
         If File.Exists(Variaveis.Diretorio_nMivorio & "\nAtualizador.zip") Then
             ZipFileExample.Zip.ExtractAll(Variaveis.Diretorio_nMivorio & "\nAtualizador.zip", Variaveis.Diretorio_nMivorio)
@@ -181,6 +188,8 @@ Partial Public Class frm_Principal
             MsgBox("UMA NOVA VERSÃO DO ATUALIZADOR DE VERSÕES FOI BAIXADA!" & vbNewLine & "EXECUTE NOVAMENTE O ATUALIZADOR PARA ATUALIZAR O SISTEMA." & vbNewLine & vbNewLine & "O ATUALIZADOR SERÁ FECHADO.", MsgBoxStyle.Information, My.Application.Info.Title)
             Variaveis.NovaVersao = True
             Application.Exit()
+        Else
+            Call RestaurarArquivosOld(True)
         End If
 
     End Sub

@@ -331,20 +331,27 @@ Partial Public Class frm_Principal
 
             st_Status.Text = "Aguarde... Baixando Última Versão Atualizador."
             System.Windows.Forms.Application.DoEvents()
-            If X_Rede_Local.Checked Then
-                If File.Exists(Url_Rede_Local & NomeArquivoZip) Then
-                    WC.DownloadFile(Url_Rede_Local & NomeArquivoZip, Diretorio_nMivorio & "\" & NomeArquivoZip)
+            Try
+                If X_Rede_Local.Checked Then
+                    If File.Exists(Url_Rede_Local & NomeArquivoZip) Then
+                        WC.DownloadFile(Url_Rede_Local & NomeArquivoZip, Diretorio_nMivorio & "\" & NomeArquivoZip)
+                    Else
+                        MsgBox("ARQUIVO COMPARTILHADO NÃO LOCALIZADO!" & vbNewLine &
+                                "Arquivo: " & Url_Rede_Local & NomeArquivoZip & vbNewLine & vbNewLine &
+                                "ATUALIZAÇÃO NÃO DE SER REALIZADA..." & vbNewLine &
+                                "VERIFIQUE AS CONFIGURAÇÕES DE ATUALIZAÇÃO VIA REDE!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                        RestaurarArquivosOld(True)
+                        Exit Sub
+                    End If
                 Else
-                    MsgBox("ARQUIVO COMPARTILHADO NÃO LOCALIZADO!" & vbNewLine &
-                            "Arquivo: " & Url_Rede_Local & NomeArquivoZip & vbNewLine & vbNewLine &
-                            "ATUALIZAÇÃO NÃO DE SER REALIZADA..." & vbNewLine &
-                            "VERIFIQUE AS CONFIGURAÇÕES DE ATUALIZAÇÃO VIA REDE!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
-                    Exit Sub
+                    ' DOWNLOAD DO ARQUIVO.
+                    WC.DownloadFile(Url_Remota & NomeArquivoZip, Diretorio_nMivorio & "\" & NomeArquivoZip)
                 End If
-            Else
-                ' DOWNLOAD DO ARQUIVO.
-                WC.DownloadFile(Url_Remota & NomeArquivoZip, Diretorio_nMivorio & "\" & NomeArquivoZip)
-            End If
+            Catch
+                ' Nothing was downloaded: the program files renamed to _OLD take their names back.
+                RestaurarArquivosOld(True)
+                Throw
+            End Try
 
             st_Status.Text = "Aguarde... Descompactando Atualizador.zip"
             System.Windows.Forms.Application.DoEvents()
@@ -373,6 +380,8 @@ Partial Public Class frm_Principal
                        "EXECUTE NOVAMENTE O ATUALIZADOR PARA ATUALIZAR O SISTEMA." & vbNewLine & vbNewLine &
                        "O ATUALIZADOR SERÁ FECHADO.", MsgBoxStyle.Information, My.Application.Info.Title)
                 Windows.Forms.Application.Exit()
+            Else
+                RestaurarArquivosOld(True)
             End If
             Cursor.Current = Cursors.Default
         Catch ex As Exception

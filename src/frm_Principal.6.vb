@@ -92,9 +92,8 @@ Partial Public Class frm_Principal
     End Sub
 
     Private Sub lkb_Enviar_Email_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lkb_Enviar_Email.LinkClicked
-        ' A license must be selected. With none selected, ToString is called on Nothing and throws
-        ' here, outside the Try in Enviar_Email_Detalhes.
-        Call Enviar_Email_Detalhes(Me.lb_Licencas.SelectedItem.ToString())
+        ' With no license selected the details go without a CNPJ.
+        Call Enviar_Email_Detalhes(CStr(Me.lb_Licencas.SelectedItem))
     End Sub
 
     Public Sub Enviar_Email_Detalhes(Nr_CNPJ As String)
@@ -168,6 +167,7 @@ Partial Public Class frm_Principal
                 Cursor.Current = Cursors.Default
                 MsgBox(ex.Message, vbCritical + vbOKOnly, My.Application.Info.Title)
                 msg.Dispose()
+                client.Dispose()
                 st_Status.Text = "Pronto."
                 Exit Sub
             End Try
@@ -176,6 +176,7 @@ Partial Public Class frm_Principal
 
             msg.Dispose()
             msg = Nothing
+            client.Dispose()
             client = Nothing
 
             MsgBox("EMAIL ENVIADO COM SUCESSO!", vbInformation + vbOKOnly, My.Application.Info.Title)
@@ -261,6 +262,7 @@ Partial Public Class frm_Principal
                         Else
                             CnBanco.Execute(String.Format("INSERT INTO TBL_MATERIAIS_CEST (CD_CEST, DS_NCM, DS_OBS) VALUES ('{0}', '{1}', '{2}') ", codigoCest.Replace("'", "''"), ncm.Replace("'", "''"), descricao.Replace("'", "''")))
                         End If
+                        recordSet.Close()
                     End While
                 End Using
             End If

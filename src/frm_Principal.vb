@@ -30,8 +30,8 @@ Partial Public Class frm_Principal
     ''' with "conection_".
     ''' </summary>
     Private Sub Carrega_Combo()
+        Dim xc_Ler_Diretorio As System.Xml.XmlTextReader = Nothing ' estou abrindo um arquivo XML
         Try
-            Dim xc_Ler_Diretorio As System.Xml.XmlTextReader ' estou abrindo um arquivo XML
 
             ' With no settings file the combo keeps whatever it held before and gets no "Nenhum"
             ' entry or selection.
@@ -73,6 +73,8 @@ Partial Public Class frm_Principal
             xc_Ler_Diretorio.Close()
 
         Catch ex As Exception
+            ' A file that fails partway is closed here too, so it stays unlocked.
+            If xc_Ler_Diretorio IsNot Nothing Then xc_Ler_Diretorio.Close()
             ' The method name is appended so the handler can report where the failure happened.
             Trata_Erros(ex.Message & ControlChars.NewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, True)
         End Try

@@ -103,9 +103,9 @@ Public Class frm_Proxy
                     Arquivo.WriteLine("<?xml version=" + Chr(34) + "1.0" + Chr(34) + " encoding=" + Chr(34) + "utf-8" + Chr(34) + "?>")
                     Arquivo.WriteLine("<config>")
                     Arquivo.WriteLine("<config_proxy>")
-                    Arquivo.WriteLine("<servidor>" + txt_Servidor.Text + "</servidor>")
-                    Arquivo.WriteLine("<porta>" + txt_Porta.Text + "</porta>")
-                    Arquivo.WriteLine("<user>" + txt_Usuario.Text + "</user>")
+                    Arquivo.WriteLine("<servidor>" + Security.SecurityElement.Escape(txt_Servidor.Text) + "</servidor>")
+                    Arquivo.WriteLine("<porta>" + Security.SecurityElement.Escape(txt_Porta.Text) + "</porta>")
+                    Arquivo.WriteLine("<user>" + Security.SecurityElement.Escape(txt_Usuario.Text) + "</user>")
                     Arquivo.WriteLine("<password>" + oCriptografia.clsCrypto(txt_Senha.Text, True) + "</password>")
                     If X_Autenticar.Checked Then
                          Arquivo.WriteLine("<x_autentica>1</x_autentica>")

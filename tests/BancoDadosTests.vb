@@ -67,4 +67,13 @@ Public Class BancoDadosTests
         Assert.Equal({"1.2.0.0", "26.4.0.0"}, Versoes)
         Assert.Equal("26.4.0.0", Variaveis.Ds_Versao_Disponivel_FTP)
     End Sub
+
+    <Fact>
+    Public Sub Codigos_da_operacao_fiscal_tem_cada_um_a_sua_base_legal()
+        Dim Linhas As String() = Nothing
+        Ui.Executar(Sub() Linhas = CType(Chamar(Testes.Nova_Principal(), "RetornaVetorOperacao"), String()))
+        ' Each row: 'category;legal basis','code',...
+        Dim Bases = Linhas.Select(Function(l) New With {.Codigo = l.Split("'"c)(3), .Base = l.Split("'"c)(1).Split(";"c)(1)}).ToList()
+        Assert.Empty(Bases.GroupBy(Function(b) b.Base).Where(Function(g) g.Select(Function(b) b.Codigo).Distinct().Count() > 1).Select(Function(g) g.Key))
+    End Sub
 End Class

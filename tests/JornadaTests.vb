@@ -102,11 +102,13 @@ Public Class JornadaTests
                         Form.lb_Licencas.Items.Add("12.345.678/0001-90")
                         Form.lb_Licencas.SelectedIndex = 0
                         Chamar(Form, "lkb_Enviar_Email_LinkClicked", Form.lkb_Enviar_Email, Nothing)
+                        Form.lb_Licencas.SelectedIndex = -1
+                        Chamar(Form, "lkb_Enviar_Email_LinkClicked", Form.lkb_Enviar_Email, Nothing)
                         Form.Close()
                     End Sub)
         Assert.Contains("Conexão: Nenhum", File.ReadAllText("Opcoes_Atualizacao.txt"))
         Assert.DoesNotContain("EMAIL ENVIADO COM SUCESSO!", Ui.Mensagens)
-        Assert.Contains("Message could not be sent.", Ui.Mensagens)
+        Assert.Equal(2, Ui.Mensagens.Where(Function(m) m = "Message could not be sent.").Count())
     End Sub
 
     <Fact>

@@ -54,16 +54,17 @@ Class Zip
 
                         If newFilePath <> String.Empty Then
                             Dim destinationFile As String = destination & Path.DirectorySeparatorChar & theEntry.Name
-                            ' The retry reads on from the current stream position. It gets the
-                            ' whole entry only when the first attempt failed before reading, for
-                            ' example when deleting or opening the target failed. The retry name
-                            ' always ends in "_Novo.dll", whatever the entry's own extension. If
-                            ' the retry also fails, the exception ends the extraction.
+                            ' The retry reads on from the current stream position, so it is made
+                            ' only when the first attempt failed before reading, when deleting or
+                            ' opening the target failed. A failure after reading began
+                            ' (InvalidDataException) ends the extraction. The retry name keeps the
+                            ' entry's own extension, "X.dll" becoming "X_Novo.dll". If the retry
+                            ' also fails, the exception ends the extraction.
                             Try
                                 DecompressAndWriteFile(destinationFile, inZip)
-                            Catch ex As Exception
+                            Catch ex As Exception When Not TypeOf ex Is InvalidDataException
                                 ' Arquivo está em uso, salva com sufixo alternativo
-                                DecompressAndWriteFile(Path.Combine(Path.GetDirectoryName(destinationFile), Path.GetFileNameWithoutExtension(newFilePath) & "_Novo.dll"), inZip)
+                                DecompressAndWriteFile(Path.Combine(Path.GetDirectoryName(destinationFile), Path.GetFileNameWithoutExtension(newFilePath) & "_Novo" & Path.GetExtension(newFilePath)), inZip)
                             End Try
                             ' Counts written files only. Folders and skipped libraries are not
                             ' included.
@@ -138,8 +139,10 @@ Class Zip
                     Exit Do
                 End If
             Loop
-        Catch ex As Exception
-            Throw
+        Catch ex As Exception When destinationFile IsNot Nothing
+            ' The target was opened, so part of the entry may already be read: no retry can
+            ' write it whole.
+            Throw New InvalidDataException(ex.Message, ex)
         Finally
             If destinationFile IsNot Nothing Then
                 destinationFile.Close()
