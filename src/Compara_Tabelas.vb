@@ -1,7 +1,7 @@
 Imports nAtualizador.Procedures
 Imports ADODB
 Module Compara_Tabelas
-    Public Sub j()
+    Public Sub Comparar_Tabelas()
         Dim rs_Ajuste_Limpa As New Recordset
         Dim rs_Ajuste As New Recordset
         Try

@@ -1,7 +1,7 @@
 Imports nAtualizador.Procedures
 Imports ADODB
 Module Compara_Tabelas_Log
-    Public Sub k()
+    Public Sub Comparar_Tabelas_Log()
 
         Dim ds_erros As String = ""
         Dim ds_comando As String = ""

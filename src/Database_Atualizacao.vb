@@ -115,13 +115,13 @@ Module Database_Atualizacao
                               Order By Versao_Item
                               Select Nome = Versao_Item.ToString()
                 For Each Versao_Item As String In Versoes
-                    Load_Tabelas.n(Versao_Item)
+                    Load_Tabelas.Pegar_Tabelas(Versao_Item)
                 Next
                 Load_Views.Pegar_Views(Versao_Conversao.ToString())
-                Load_Procedures.m()
+                Load_Procedures.Pegar_Procedures()
 
                 Dim Opcoes As New Update_Opcoes(CnBanco, CnBanco_Limpa, Tipos.TDatabase.EMPRESARIAL, X_Trigger)
-                Compara_Tabelas.j()
+                Compara_Tabelas.Comparar_Tabelas()
                 Atualiza_Tabelas(Opcoes)
                 Atualiza_PK(Opcoes)
                 Atualiza_FK(Opcoes)

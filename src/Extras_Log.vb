@@ -9,7 +9,7 @@ Module Extras_Log
 
         Try
 
-            Call Compara_Tabelas_Log.k()
+            Call Compara_Tabelas_Log.Comparar_Tabelas_Log()
 
             ' The history database name is the main database name plus a suffix. For example, X
             ' becomes X_Historico_Dados.

@@ -9,7 +9,7 @@ Module Load_Procedures
     ''' Rebuilds the list from scratch on every call. Names are plain string literals, and nothing
     ''' here checks that a procedure with that name exists in the database.
     ''' </summary>
-    Public Sub m()
+    Public Sub Pegar_Procedures()
 
         Try
 

@@ -7,7 +7,7 @@ Imports ADODB
 ''' reached version goes to Ds_Versao_Atual_Database.
 ''' </summary>
 Module Load_Tabelas
-    Public Sub n(Versao As String)
+    Public Sub Pegar_Tabelas(Versao As String)
 
         Try
 

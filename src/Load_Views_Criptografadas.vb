@@ -1,6 +1,6 @@
 Module Load_Views_Criptografadas
 
-    Public Sub q()
+    Public Sub Pegar_Views_Criptografadas()
 
         Dim qrData As ADODB.Recordset = New ADODB.RecordsetClass
         Try

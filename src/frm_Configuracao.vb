@@ -24,7 +24,7 @@ Public Class frm_Configuracao
 
             ' This is filled before the file check, so the hidden label has text even when no
             ' config exists.
-            lblUltimaCompilação.Text = teste.GetLinkerTime(System.Reflection.Assembly.GetExecutingAssembly, Nothing)
+            lblUltimaCompilação.Text = Data_Compilacao.GetLinkerTime(System.Reflection.Assembly.GetExecutingAssembly, Nothing)
             ' Both combos start on their first entry, so a first save, with no file yet, never
             ' writes -1.
             cmb_VersaoDownload.SelectedIndex = 0

@@ -1,6 +1,6 @@
 Imports System
 
-Public Module teste
+Public Module Data_Compilacao
     Public Function GetLinkerTime(ByVal assembly As System.Reflection.Assembly, Optional ByVal target As TimeZoneInfo = Nothing) As DateTime
         Dim filePath As String = assembly.Location
         Dim buffer As Byte() = New Byte(2047) {}

@@ -20,7 +20,10 @@ Partial Public Class frm_Principal
     Inherits System.Windows.Forms.Form
 
 #Region "Declarações"
-
+    Private Structure Versao
+        Public VersaoInicio As Integer
+        Public VersaoFim As Integer
+    End Structure
 #End Region
 
 #Region "Rotinas de Diretório"
@@ -524,7 +527,7 @@ Partial Public Class frm_Principal
 
                 Carregar_Tabelas_Dados_Dados_Padrao()
 
-                Load_Views_Criptografadas.q()
+                Load_Views_Criptografadas.Pegar_Views_Criptografadas()
 
             End If
 

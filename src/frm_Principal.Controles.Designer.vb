@@ -1,6 +1,68 @@
 Partial Class frm_Principal
+
     Inherits System.Windows.Forms.Form
 
+    Friend WithEvents bar_Status As StatusStrip
+    Friend WithEvents st_Status As ToolStripStatusLabel
+    Friend WithEvents tab_Principal As TabControl
+    Friend WithEvents tab_Bem_Vindo As TabPage
+    Friend WithEvents img_Atualizador As PictureBox
+    Friend WithEvents Panel1 As Panel
+    Friend WithEvents btn_Configurar As Button
+    Friend WithEvents cmb_Conexao As ComboBox
+    Friend WithEvents Label6 As Label
+    Friend WithEvents btn_Proximo_Dados_Personalizacao As Button
+    Friend WithEvents tab_Dados_Personalizacao As TabPage
+    Friend WithEvents tab_Opcoes As TabPage
+    Friend WithEvents Panel3 As Panel
+    Friend WithEvents btn_Proximo_Arquivos_Sistema As Button
+    Friend WithEvents btn_Voltar_Dados_Personalizacao As Button
+    Friend WithEvents tab_Banco_Dados As TabPage
+    Friend WithEvents Panel5 As Panel
+    Friend WithEvents btn_Avancar_Banco_Dados As Button
+    Friend WithEvents ErrorProvider As ErrorProvider
+    Friend WithEvents lb_Licencas As ListBox
+    Friend WithEvents Label1 As Label
+    Friend WithEvents ed_Empresa As TextBox
+    Friend WithEvents lab_Empresa As Label
+    Friend WithEvents ed_DtValidade As TextBox
+    Friend WithEvents Label2 As Label
+    Friend WithEvents ed_Servidor As TextBox
+    Friend WithEvents Label4 As Label
+    Friend WithEvents ed_Representante As TextBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents ed_DtAtivacao As TextBox
+    Friend WithEvents Label5 As Label
+    Friend WithEvents ed_Versao_SQL As TextBox
+    Friend WithEvents Label9 As Label
+    Friend WithEvents ed_Sistema_Operacional As TextBox
+    Friend WithEvents Label8 As Label
+    Friend WithEvents ed_Banco_Dados As TextBox
+    Friend WithEvents Label7 As Label
+    Friend WithEvents DataGridViewProgressColumn1 As DataGridViewProgressColumn
+    Friend WithEvents DataGridViewProgressColumn2 As DataGridViewProgressColumn
+    Friend WithEvents tab_Arquivos_Sistema As TabPage
+    Friend WithEvents Panel4 As Panel
+    Friend WithEvents btn_Avancar_Arquivos As Button
+    Friend WithEvents dgv_Arquivos As DataGridView
+    Friend WithEvents tab_Concluido As TabPage
+    Friend WithEvents Panel7 As Panel
+    Friend WithEvents btn_Finalizar As Button
+    Friend WithEvents pnl_Somente_Database As Panel
+    Friend WithEvents pnl_Caminho_Rede As Panel
+    Friend WithEvents lbl_Caminho As Label
+    Friend WithEvents cbReatualizarBaseDados As CheckBox
+    Friend WithEvents X_Rede_Local As CheckBox
+    Friend WithEvents X_Link_Alernativo As CheckBox
+    Friend WithEvents Descricao As DataGridViewTextBoxColumn
+    Friend WithEvents Percentual As DataGridViewProgressColumn
+    Friend WithEvents DataGridViewProgressColumn3 As DataGridViewProgressColumn
+    Friend WithEvents clb_Opcoes As CheckedListBox
+    Friend WithEvents pnl_Versoes As Panel
+    Friend WithEvents cmb_Versoes As ComboBox
+    Friend WithEvents lab_Versoes As Label
+    Friend WithEvents txt_Caminho As TextBox
+    Friend WithEvents dgv_Banco_Dados As DataGridView
     Friend WithEvents Descricao_DB As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents Percentual_DB As nAtualizador.DataGridViewProgressColumn
     Friend WithEvents Panel8 As System.Windows.Forms.Panel
@@ -49,9 +111,4 @@ Partial Class frm_Principal
     Friend WithEvents lbl_Versao_Atualizador As Label
     Friend WithEvents lbl_DtCompilacao As Label
     Friend WithEvents lblVersaoAtualSistamaAtualizacao As Label
-
-    Private Structure Versao
-        Public VersaoInicio As Integer
-        Public VersaoFim As Integer
-    End Structure
 End Class
