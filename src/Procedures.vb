@@ -1892,7 +1892,7 @@ Module Procedures
         Catch ex As Exception
             If ExibirMensagemErro Then Trata_Erros(String.Format("{0}{1}Natureza do Evento: {2}", ex.Message, vbCrLf, System.Reflection.MethodBase.GetCurrentMethod().Name), True)
         Finally
-            If Rst.State = 1 Then Rst.Close() 'state=1 (true) indica que o recordset continua ativo.
+            If Rst.State = ADODB.ObjectStateEnum.adStateOpen Then Rst.Close()
             Rst = Nothing
         End Try
     End Function
