@@ -1033,9 +1033,9 @@ Module Procedures
                 VXmlNoC = VXmlDoc.SelectSingleNode("//config_proxy")
 
                 If Not VXmlNoC Is Nothing Then
-                    Servidor_Proxy = VXmlNoC.ChildNodes.Item(0).InnerText.ToString
-                    Porta_Proxy = VXmlNoC.ChildNodes.Item(1).InnerText.ToString
-                    Usuario_Proxy = VXmlNoC.ChildNodes.Item(2).InnerText.ToString
+                    Servidor_Proxy = VXmlNoC.ChildNodes.Item(0).InnerText
+                    Porta_Proxy = VXmlNoC.ChildNodes.Item(1).InnerText
+                    Usuario_Proxy = VXmlNoC.ChildNodes.Item(2).InnerText
                     If Trim(VXmlNoC.ChildNodes.Item(3).InnerText) <> "" Then
                         Senha_Proxy = Cripto.clsCrypto(VXmlNoC.ChildNodes.Item(3).InnerText.ToString, False)
                     End If
@@ -1679,13 +1679,13 @@ Module Procedures
     Public Sub Backup_Arquivos()
         Try
 
-            If frm_Principal.dgv_Arquivos.Rows.Item(CInt(Nr_Atualizacao_Atual)).Cells("Percentual").Value <> 100 Then
-                frm_Principal.dgv_Arquivos.Rows.Item(CInt(Nr_Atualizacao_Atual)).DefaultCellStyle.BackColor = Variaveis.Cor_Falha
-                frm_Principal.dgv_Arquivos.Rows.Item(CInt(Nr_Atualizacao_Atual)).Cells("Descricao").ToolTipText = "ARQUIVO NÃO LOCALIZADO!" & vbNewLine _
-                    & "[ " & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Arquivo & " ]" & vbNewLine & Variaveis.Url_Baixar & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Arquivo
+            If frm_Principal.dgv_Arquivos.Rows.Item(Nr_Atualizacao_Atual).Cells("Percentual").Value <> 100 Then
+                frm_Principal.dgv_Arquivos.Rows.Item(Nr_Atualizacao_Atual).DefaultCellStyle.BackColor = Variaveis.Cor_Falha
+                frm_Principal.dgv_Arquivos.Rows.Item(Nr_Atualizacao_Atual).Cells("Descricao").ToolTipText = "ARQUIVO NÃO LOCALIZADO!" & vbNewLine _
+                    & "[ " & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Arquivo & " ]" & vbNewLine & Variaveis.Url_Baixar & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Arquivo
             Else
 
-                Dim X_Ds_Ext_Full As String = Replace(Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Arquivo, ".zip", ".exe")
+                Dim X_Ds_Ext_Full As String = Replace(Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Arquivo, ".zip", ".exe")
 
                 If System.IO.File.Exists(Variaveis.Diretorio_nMivorio & "\" & X_Ds_Ext_Full) Then
                     Variaveis.Ds_Versao_Anterior_EXE = FileVersionInfo.GetVersionInfo(Variaveis.Diretorio_nMivorio & "\" & X_Ds_Ext_Full).FileVersion
@@ -1699,7 +1699,7 @@ Module Procedures
                 End If
                 Threading.Thread.Sleep(1000)
                 'REALIZA BACKUP DOS EXECUTÁVEIS DO INICIO DA APLICAÇÃO
-                frm_Principal.st_Status.Text = "Aguarde... Realizando Backup do " & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Descricao & "."
+                frm_Principal.st_Status.Text = "Aguarde... Realizando Backup do " & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Descricao & "."
                 Application.DoEvents()
 
                 'VERIFICA SE EXISTE ARQUIVO JÁ NO LOCAL DE DESTINO
@@ -1710,7 +1710,7 @@ Module Procedures
                 Threading.Thread.Sleep(1000)
 
                 'REALIZA BACKUP DA VERSAO ANTERIOR DOS EXECUTÁVEIS DO INICIO DA APLICAÇÃO
-                frm_Principal.st_Status.Text = "Aguarde... Fazendo Backup da Versão Anterior " & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Descricao & "."
+                frm_Principal.st_Status.Text = "Aguarde... Fazendo Backup da Versão Anterior " & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Descricao & "."
                 Application.DoEvents()
 
                 'VERIFICA SE NA PASTA DE INSTALAÇÃO EXISTE EXECUTÁVEIS PRINCIPAIS, ANTES DE GERAR UM BACKUP
@@ -1725,9 +1725,9 @@ Module Procedures
                 End If
 
                 'PARA OS DEMAIS ARQUIVOS QUE TENHAM EXTENÇÃO .ZIP
-                If Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Arquivo.Contains(".zip") Then
+                If Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Arquivo.Contains(".zip") Then
                     'EXCLUI PRINCIPAIS ANTES DE FAZER DESCOMPACTACAO
-                    frm_Principal.st_Status.Text = "Aguarde... Excluindo Versão Anterior " & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Descricao & "."
+                    frm_Principal.st_Status.Text = "Aguarde... Excluindo Versão Anterior " & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Descricao & "."
                     Application.DoEvents()
 
                     'VERIFICA SE NA PASTA DE INSTALAÇÃO EXISTE EXECUTÁVEIS PRINCIPAIS PARA FAZER A DESCOMPACTACAO FORÇADA
@@ -1737,11 +1737,11 @@ Module Procedures
                     End If
 
                     'DESCOMPACTA BIBLIOTECAS PRINCIPAIS
-                    frm_Principal.st_Status.Text = "Aguarde... Descompactando Executável " & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Descricao & "."
+                    frm_Principal.st_Status.Text = "Aguarde... Descompactando Executável " & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Descricao & "."
                     Application.DoEvents()
 
                     'DESCOMPACTA NA PASTA DE INSTALAÇÃO
-                    ZipFileExample.Zip.ExtractAll(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Arquivo, Variaveis.Diretorio_nMivorio)
+                    ZipFileExample.Zip.ExtractAll(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Arquivo, Variaveis.Diretorio_nMivorio)
                 End If
             End If
 
@@ -1753,10 +1753,10 @@ Module Procedures
     Public Sub Backup_Diretorio()
         Try
 
-            If frm_Principal.dgv_Arquivos.Rows.Item(CInt(Nr_Atualizacao_Atual)).Cells("Percentual").Value <> 100 Then
-                frm_Principal.dgv_Arquivos.Rows.Item(CInt(Nr_Atualizacao_Atual)).DefaultCellStyle.BackColor = Variaveis.Cor_Falha
-                frm_Principal.dgv_Arquivos.Rows.Item(CInt(Nr_Atualizacao_Atual)).Cells("Descricao").ToolTipText = "ARQUIVO NÃO LOCALIZADO!" & vbNewLine _
-                    & "[ " & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Arquivo & " ]" & vbNewLine & Variaveis.Url_Baixar & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Arquivo
+            If frm_Principal.dgv_Arquivos.Rows.Item(Nr_Atualizacao_Atual).Cells("Percentual").Value <> 100 Then
+                frm_Principal.dgv_Arquivos.Rows.Item(Nr_Atualizacao_Atual).DefaultCellStyle.BackColor = Variaveis.Cor_Falha
+                frm_Principal.dgv_Arquivos.Rows.Item(Nr_Atualizacao_Atual).Cells("Descricao").ToolTipText = "ARQUIVO NÃO LOCALIZADO!" & vbNewLine _
+                    & "[ " & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Arquivo & " ]" & vbNewLine & Variaveis.Url_Baixar & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Arquivo
             Else
 
                 'VERIFICA SE PESO INICIO PASTA C:\Backup USADA NO PRINCIPAL EXISTE
@@ -1765,51 +1765,51 @@ Module Procedures
                 End If
                 Threading.Thread.Sleep(1000)
                 'VERIFICA SE A PASTA INFORMADA PELO LISTA_GRID_ARQUIVOS EXISTE NA PASTA DE INSTALAÇÃO
-                If Not Directory.Exists(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup) Then
-                    Directory.CreateDirectory(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup)
+                If Not Directory.Exists(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Pasta_Backup) Then
+                    Directory.CreateDirectory(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Pasta_Backup)
                 End If
                 Threading.Thread.Sleep(1000)
 
                 'PARA PASTAS QUE VIREM ESPECIFICADAS NO LISTA_GRID_ARQUIVO , DEVE SER EXCLUIDO ANTES DE FAZER BACKUP
-                If Directory.Exists(Variaveis.Diretorio_Backup & "\" & Variaveis.Ds_Versao_Anterior_Principal_EXE & "\" & Variaveis.Dt_Atual_Servidor & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup) Then
-                    Dim LtoBeDeleted As New IO.DirectoryInfo(Variaveis.Diretorio_Backup & "\" & Variaveis.Ds_Versao_Anterior_Principal_EXE & "\" & Variaveis.Dt_Atual_Servidor & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup)
+                If Directory.Exists(Variaveis.Diretorio_Backup & "\" & Variaveis.Ds_Versao_Anterior_Principal_EXE & "\" & Variaveis.Dt_Atual_Servidor & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Pasta_Backup) Then
+                    Dim LtoBeDeleted As New IO.DirectoryInfo(Variaveis.Diretorio_Backup & "\" & Variaveis.Ds_Versao_Anterior_Principal_EXE & "\" & Variaveis.Dt_Atual_Servidor & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Pasta_Backup)
                     LtoBeDeleted.Delete(True)
                 End If
-                If Not Directory.Exists(Variaveis.Diretorio_Backup & "\" & Variaveis.Ds_Versao_Anterior_Principal_EXE & "\" & Variaveis.Dt_Atual_Servidor & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup) Then
-                    Directory.CreateDirectory(Variaveis.Diretorio_Backup & "\" & Variaveis.Ds_Versao_Anterior_Principal_EXE & "\" & Variaveis.Dt_Atual_Servidor & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup)
+                If Not Directory.Exists(Variaveis.Diretorio_Backup & "\" & Variaveis.Ds_Versao_Anterior_Principal_EXE & "\" & Variaveis.Dt_Atual_Servidor & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Pasta_Backup) Then
+                    Directory.CreateDirectory(Variaveis.Diretorio_Backup & "\" & Variaveis.Ds_Versao_Anterior_Principal_EXE & "\" & Variaveis.Dt_Atual_Servidor & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Pasta_Backup)
                 End If
                 Threading.Thread.Sleep(1000)
 
                 'VARIAVEL QUE IRA POPULAR NOVAMENTE O CAMINHO DO ARQUIVO PARA EXCLUIR A RAIZ DO TEXTO , PASSADA PELO CAMINHO DE ORIGEM
                 Dim X_Ds_Cnh_Update_File As String = ""
 
-                frm_Principal.st_Status.Text = "Aguarde... Fazendo Backup " & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Descricao & "."
+                frm_Principal.st_Status.Text = "Aguarde... Fazendo Backup " & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Descricao & "."
                 Application.DoEvents()
 
                 ' The subfolders too, since the whole folder is deleted below.
-                Dim X_Files() As String = Directory.GetFiles(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup, "*", SearchOption.AllDirectories)
+                Dim X_Files() As String = Directory.GetFiles(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Pasta_Backup, "*", SearchOption.AllDirectories)
                 For i As Integer = 0 To UBound(X_Files)
 
                     ' armazena o nome do arquivo sem o caminho da pasta de origem
-                    X_Ds_Cnh_Update_File = Split(X_Files(i).ToString(), Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup)(1)
+                    X_Ds_Cnh_Update_File = Split(X_Files(i), Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Pasta_Backup)(1)
 
-                    Directory.CreateDirectory(Path.GetDirectoryName(Variaveis.Diretorio_Backup & "\" & Variaveis.Ds_Versao_Anterior_Principal_EXE & "\" & Variaveis.Dt_Atual_Servidor & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup & X_Ds_Cnh_Update_File))
-                    File.Copy(X_Files(i), Variaveis.Diretorio_Backup & "\" & Variaveis.Ds_Versao_Anterior_Principal_EXE & "\" & Variaveis.Dt_Atual_Servidor & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup & X_Ds_Cnh_Update_File)
+                    Directory.CreateDirectory(Path.GetDirectoryName(Variaveis.Diretorio_Backup & "\" & Variaveis.Ds_Versao_Anterior_Principal_EXE & "\" & Variaveis.Dt_Atual_Servidor & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Pasta_Backup & X_Ds_Cnh_Update_File))
+                    File.Copy(X_Files(i), Variaveis.Diretorio_Backup & "\" & Variaveis.Ds_Versao_Anterior_Principal_EXE & "\" & Variaveis.Dt_Atual_Servidor & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Pasta_Backup & X_Ds_Cnh_Update_File)
 
                 Next
 
                 'EXCLUI PASTAS PRINCIPAIS
-                If Directory.Exists(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup) Then
-                    Dim LtoBeDeleted As New IO.DirectoryInfo(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup)
+                If Directory.Exists(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Pasta_Backup) Then
+                    Dim LtoBeDeleted As New IO.DirectoryInfo(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Pasta_Backup)
                     LtoBeDeleted.Delete(True)
                 End If
 
                 'DESCOMPACTA BIBLIOTECAS PRINCIPAIS
-                frm_Principal.st_Status.Text = "Aguarde... Descompactando " & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Descricao & "."
+                frm_Principal.st_Status.Text = "Aguarde... Descompactando " & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Descricao & "."
                 Application.DoEvents()
-                If Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Arquivo.Contains(".zip") Then
+                If Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Arquivo.Contains(".zip") Then
                     'DESCOMPACTA NA PASTA DEFINIDA PELO LISTA_GRID_ARQUIVOS
-                    ZipFileExample.Zip.ExtractAll(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Arquivo, Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup)
+                    ZipFileExample.Zip.ExtractAll(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Arquivo, Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Pasta_Backup)
                 End If
             End If
 
@@ -1822,7 +1822,7 @@ Module Procedures
         Try
 
             Dim X_Pasta As String = ""
-            If Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Arquivo = "DirectEmp.zip" Then
+            If Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Arquivo = "DirectEmp.zip" Then
 
                 X_Pasta = My.Application.Info.DirectoryPath.Replace("nMivorioAtualizador", "Empresarial")
             Else
@@ -1831,30 +1831,30 @@ Module Procedures
 
             End If
 
-            If Trim(Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup) = "" Then
+            If Trim(Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Pasta_Backup) = "" Then
                 Exit Sub
             End If
 
-            If frm_Principal.dgv_Arquivos.Rows.Item(CInt(Nr_Atualizacao_Atual)).Cells("Percentual").Value <> 100 Then
-                frm_Principal.dgv_Arquivos.Rows.Item(CInt(Nr_Atualizacao_Atual)).DefaultCellStyle.BackColor = Variaveis.Cor_Falha
-                frm_Principal.dgv_Arquivos.Rows.Item(CInt(Nr_Atualizacao_Atual)).Cells("Descricao").ToolTipText = "ARQUIVO NÃO LOCALIZADO!" & vbNewLine _
-                    & "[ " & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Arquivo & " ]" & vbNewLine & Variaveis.Url_Baixar & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Arquivo
+            If frm_Principal.dgv_Arquivos.Rows.Item(Nr_Atualizacao_Atual).Cells("Percentual").Value <> 100 Then
+                frm_Principal.dgv_Arquivos.Rows.Item(Nr_Atualizacao_Atual).DefaultCellStyle.BackColor = Variaveis.Cor_Falha
+                frm_Principal.dgv_Arquivos.Rows.Item(Nr_Atualizacao_Atual).Cells("Descricao").ToolTipText = "ARQUIVO NÃO LOCALIZADO!" & vbNewLine _
+                    & "[ " & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Arquivo & " ]" & vbNewLine & Variaveis.Url_Baixar & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Arquivo
             Else
 
                 'PARA PASTAS QUE VIREM ESPECIFICADAS NO LISTA_GRID_ARQUIVO , DEVE SER EXCLUIDO ANTES DE DESCOMPACTAR
-                If Directory.Exists(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup) Then
-                    Dim LtoBeDeleted As New IO.DirectoryInfo(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Pasta_Backup)
+                If Directory.Exists(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Pasta_Backup) Then
+                    Dim LtoBeDeleted As New IO.DirectoryInfo(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Pasta_Backup)
                     LtoBeDeleted.Delete(True)
                 End If
 
                 'DESCOMPACTA BIBLIOTECAS PRINCIPAIS
-                frm_Principal.st_Status.Text = "Aguarde... Descompactando " & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Descricao & "."
+                frm_Principal.st_Status.Text = "Aguarde... Descompactando " & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Descricao & "."
                 Application.DoEvents()
 
-                If Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Arquivo.Contains(".zip") Then
+                If Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Arquivo.Contains(".zip") Then
 
                     'DESCOMPACTA NA PASTA DEFINIDA NA VARIAVEL X_PASTA
-                    ZipFileExample.Zip.ExtractAll(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(CInt(Nr_Atualizacao_Atual)).Arquivo, X_Pasta)
+                    ZipFileExample.Zip.ExtractAll(Variaveis.Diretorio_nMivorio & "\" & Lista_Grid_Arquivos(Nr_Atualizacao_Atual).Arquivo, X_Pasta)
                 End If
             End If
 
