@@ -1066,19 +1066,19 @@ Module Procedures
 
     Public Function Busca_Count(ByVal Tabela As String, ByVal Filtro As String, Optional ByVal Conexao As ADODB.Connection = Nothing) As Long
 
-        Dim Rst_Ident As ADODB.Recordset
-        Dim Identy As Long = 0
+        Dim Rst_Count As ADODB.Recordset
+        Dim Nr_Total As Long = 0
 
         Try
 
             If Len(Tabela) = 0 Then
-                Return Identy
+                Return Nr_Total
             End If
 
-            Rst_Ident = New ADODB.Recordset
+            Rst_Count = New ADODB.Recordset
             Dim Sql As String
 
-            With Rst_Ident
+            With Rst_Count
                 If Not Conexao Is Nothing Then
                     .ActiveConnection = Conexao
                 Else
@@ -1093,17 +1093,17 @@ Module Procedures
                 .Open(Sql, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
                 Sql = String.Empty
 
-                Identy = Rst_Ident.Fields("TOTAL").Value
+                Nr_Total = Rst_Count.Fields("TOTAL").Value
 
                 .Close()
             End With
 
-            Rst_Ident = Nothing
+            Rst_Count = Nothing
         Catch ex As Exception
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name)
         End Try
 
-        Busca_Count = Identy
+        Busca_Count = Nr_Total
 
     End Function
 
@@ -1204,19 +1204,19 @@ Module Procedures
 
     Public Function Busca_Campo_Tabela(ByVal Chave As String, ByVal Tabela As String, ByVal Filtro As String, Optional ByVal Conexao As ADODB.Connection = Nothing) As String
 
-        Dim Rst_Ident As ADODB.Recordset
-        Dim Identy As String = ""
+        Dim Rst_Campo As ADODB.Recordset
+        Dim Ds_Valor As String = ""
 
         Try
 
             If Len(Tabela) = 0 Then
-                Return Identy
+                Return Ds_Valor
             End If
 
-            Rst_Ident = New ADODB.Recordset
+            Rst_Campo = New ADODB.Recordset
             Dim Sql As String
 
-            With Rst_Ident
+            With Rst_Campo
                 If Not Conexao Is Nothing Then
                     .ActiveConnection = Conexao
                 Else
@@ -1233,21 +1233,21 @@ Module Procedures
 
                 If .RecordCount > 0 Then
                     If Not IsDBNull(.Fields(Chave).Value) Then
-                        Identy = .Fields(Chave).Value
+                        Ds_Valor = .Fields(Chave).Value
                     End If
                 Else
-                    Identy = ""
+                    Ds_Valor = ""
                 End If
 
                 .Close()
             End With
 
-            Rst_Ident = Nothing
+            Rst_Campo = Nothing
         Catch ex As Exception
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name)
         End Try
 
-        Busca_Campo_Tabela = Identy
+        Busca_Campo_Tabela = Ds_Valor
 
     End Function
 
