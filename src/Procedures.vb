@@ -986,10 +986,10 @@ Module Procedures
 
                     For Each n As XmlNode In nodes
                         Dim valor = n.InnerText.Trim
-                        Dim vext As Version
-                        If Version.TryParse(valor, vext) Then
-                            If X_Teste OrElse vext >= versaoAtual Then
-                                If ehVersaoDevTeste OrElse EhVersaoBase(vext) Then frm_Principal.cmb_Versoes.Items.Add(valor)
+                        Dim versaoDisponivel As Version
+                        If Version.TryParse(valor, versaoDisponivel) Then
+                            If X_Teste OrElse versaoDisponivel >= versaoAtual Then
+                                If ehVersaoDevTeste OrElse EhVersaoBase(versaoDisponivel) Then frm_Principal.cmb_Versoes.Items.Add(valor)
                             End If
                         End If
                     Next
@@ -1421,15 +1421,15 @@ Module Procedures
                             Exit Sub
                         End If
 
-                        Dim SF As String = "Desktop.ini"
+                        Dim Ds_Arquivo_Ini As String = "Desktop.ini"
 
                         ' Grava "Desktop.ini"
                         'Cria Objeto Direção para Definir Atributos de Sistema a Pasta
                         Dim Diretorio As DirectoryInfo
                         Diretorio = New DirectoryInfo(My.Computer.FileSystem.SpecialDirectories.Desktop & "\Mivorio Empresarial")
-                        SF = System.IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.Desktop & "\Mivorio Empresarial", SF)
+                        Ds_Arquivo_Ini = System.IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.Desktop & "\Mivorio Empresarial", Ds_Arquivo_Ini)
 
-                        Using Grava As StreamWriter = New StreamWriter(SF)
+                        Using Grava As StreamWriter = New StreamWriter(Ds_Arquivo_Ini)
                             Grava.WriteLine("[.ShellClassInfo]") ' 1st necessary part
                             Grava.WriteLine("IconFile={0}", Variaveis.Diretorio_nMivorio & "\nMivorioEmpresarial.exe") ' 2nd necessary part
                             Grava.WriteLine("IconIndex={0}", 0) ' 3rd necessary part
@@ -1439,7 +1439,7 @@ Module Procedures
                         ' Adiciona os Atributos do Sistema
                         Diretorio.Attributes = Diretorio.Attributes Or FileAttributes.System
                         ' Adiciona Arquivo em Hidden
-                        IO.File.SetAttributes(SF, IO.File.GetAttributes(SF) Or FileAttributes.Hidden)
+                        IO.File.SetAttributes(Ds_Arquivo_Ini, IO.File.GetAttributes(Ds_Arquivo_Ini) Or FileAttributes.Hidden)
 
                         Dim NewLink As IWshRuntimeLibrary.IWshShortcut
                         Dim LinkArq As IWshRuntimeLibrary.IWshShortcut
