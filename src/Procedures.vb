@@ -1013,7 +1013,7 @@ Module Procedures
         Dim VXmlDoc As XmlDocument
         Dim VXmlNoC As XmlNode
         Dim Reg As Microsoft.Win32.RegistryKey
-        Dim Array As String()
+        Dim Vetor_Proxy As String()
         Dim Port As Integer
         Dim Host As String
         Dim Cripto As Cryptografia
@@ -1049,9 +1049,9 @@ Module Procedures
                 Reg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Internet Settings", False)
 
                 If Reg IsNot Nothing AndAlso Reg.GetValue("ProxyEnable") = 1 Then
-                    Array = Split(Reg.GetValue("ProxyServer"), ":")
-                    Host = Array(0)
-                    Port = Array(1)
+                    Vetor_Proxy = Split(Reg.GetValue("ProxyServer"), ":")
+                    Host = Vetor_Proxy(0)
+                    Port = Vetor_Proxy(1)
 
                     If Trim(Servidor_Proxy) = "" Then Servidor_Proxy = Host
                     If Trim(Porta_Proxy) = "" Then Porta_Proxy = Port
@@ -1598,7 +1598,7 @@ Module Procedures
 
     Public Function Busca_Programa_Aberto() As Boolean
         Dim Rst_Processo_Aberto As ADODB.Recordset
-        Dim X_Flag As Boolean = False
+        Dim X_Sistema_Encerrado As Boolean = False
 
         Try
 
@@ -1621,9 +1621,9 @@ Module Procedures
                 Sql = String.Empty
 
                 If .RecordCount > 0 Then
-                    X_Flag = False
+                    X_Sistema_Encerrado = False
                 Else
-                    X_Flag = True
+                    X_Sistema_Encerrado = True
                 End If
 
                 .Close()
@@ -1636,11 +1636,11 @@ Module Procedures
             Return False
         End Try
 
-        If X_Flag = False Then
+        If X_Sistema_Encerrado = False Then
             MsgBox("O Mivorio Empresarial deve ser Encerrado para Prosseguir com a Atualização!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
         End If
 
-        Return X_Flag
+        Return X_Sistema_Encerrado
     End Function
 
     Public Function Busca_Nome_Servidor() As String
