@@ -22,15 +22,15 @@ Module Load_Views_Criptografadas
 
             With qrData
                 .ActiveConnection = CnBanco_Limpa
-                ' 3 is adUseClient. The client-side cursor is what makes RecordCount hold a real
+                ' The client-side cursor is what makes RecordCount hold a real
                 ' row count for the checks below.
-                .CursorLocation = 3
+                .CursorLocation = ADODB.CursorLocationEnum.adUseClient
             End With
 
             frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).Cells("Descricao_DB").Value = "Aguarde... Carregando Views Gerais do Banco de Dados."
             frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).Cells("Percentual_DB").Value = 0
 
-            If qrData.State = 1 Then qrData.Close()
+            If qrData.State = ADODB.ObjectStateEnum.adStateOpen Then qrData.Close()
             ' COUNT(*) always returns exactly one row, so the If below holds whenever this query
             ' succeeds. TOTAL only feeds the progress text and the percentage.
             ds_SQL = "SELECT COUNT(*) AS TOTAL FROM SYS.SQL_MODULES TRG, SYS.VIEWS OBJ WHERE TRG.OBJECT_ID = OBJ.OBJECT_ID"
@@ -52,7 +52,7 @@ Module Load_Views_Criptografadas
 
                 While qrData.RecordCount > 0
 
-                    If qrData.State = 1 Then qrData.Close()
+                    If qrData.State = ADODB.ObjectStateEnum.adStateOpen Then qrData.Close()
 
                     ' Pages of 50 views ordered by name, bounded by ITEM > ln_Inicio AND ITEM <=
                     ' Limite_Linha_Final. Both bounds move by one per row read. With 120 views the
@@ -102,7 +102,7 @@ Module Load_Views_Criptografadas
 
             End If
 
-            If qrData.State = 1 Then qrData.Close()
+            If qrData.State = ADODB.ObjectStateEnum.adStateOpen Then qrData.Close()
             qrData = Nothing
             System.Windows.Forms.Cursor.Current = Cursors.Default
             ' Only the success path marks the row concluded. On an exception the catch reports it
@@ -112,7 +112,7 @@ Module Load_Views_Criptografadas
 
         Catch ex As Exception
             ' The recordset and the wait cursor are released on failure too.
-            If qrData IsNot Nothing AndAlso qrData.State = 1 Then qrData.Close()
+            If qrData IsNot Nothing AndAlso qrData.State = ADODB.ObjectStateEnum.adStateOpen Then qrData.Close()
             System.Windows.Forms.Cursor.Current = Cursors.Default
             Dim r_Msg As String = ex.Message & vbCrLf _
                    & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name
