@@ -42,7 +42,6 @@ Module Load_Views_Criptografadas
 
                 vetor_View_Cryptografa.Clear()
 
-                Dim qt As Long = qrData.Fields("TOTAL").Value
                 Dim nr_Nome As Long = -1
                 Dim nm_objeto As String = ""
                 Dim i As Long = 0
@@ -78,7 +77,7 @@ Module Load_Views_Criptografadas
 
                                 ' This is computed before i advances, so with 4 views it shows 0,
                                 ' 25, 50, 75.
-                                frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).Cells("Percentual_DB").Value = CInt((i / qt) * 100)
+                                frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).Cells("Percentual_DB").Value = CInt((i / Total) * 100)
                                 Application.DoEvents()
 
                                 i += 1
@@ -114,9 +113,7 @@ Module Load_Views_Criptografadas
             ' The recordset and the wait cursor are released on failure too.
             If qrData IsNot Nothing AndAlso qrData.State = ADODB.ObjectStateEnum.adStateOpen Then qrData.Close()
             System.Windows.Forms.Cursor.Current = Cursors.Default
-            Dim r_Msg As String = ex.Message & vbCrLf _
-                   & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name
-            Call Trata_Erros(r_Msg, True)
+            Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, True)
         End Try
 
     End Sub
