@@ -7,13 +7,13 @@ Module Load_Views_Criptografadas
 
             ' Each step owns the next grid row. That row must already exist, or the index throws
             ' into the catch.
-            nr_posicao_atual_db += 1
-            frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).Selected = False
-            frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).DefaultCellStyle.BackColor = cor_Download
+            Nr_Posicao_Atual_DB += 1
+            frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Selected = False
+            frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).DefaultCellStyle.BackColor = Cor_Download
 
-            vetor_View_Cryptografa.Clear()
+            Vetor_View_Cryptografa.Clear()
 
-            frm_principal.st_Status.Text = "Aguarde... Buscando Views."
+            frm_Principal.st_Status.Text = "Aguarde... Buscando Views."
             Application.DoEvents()
 
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -27,8 +27,8 @@ Module Load_Views_Criptografadas
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClient
             End With
 
-            frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).Cells("Descricao_DB").Value = "Aguarde... Carregando Views Gerais do Banco de Dados."
-            frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).Cells("Percentual_DB").Value = 0
+            frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Cells("Descricao_DB").Value = "Aguarde... Carregando Views Gerais do Banco de Dados."
+            frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Cells("Percentual_DB").Value = 0
 
             If qrData.State = ADODB.ObjectStateEnum.adStateOpen Then qrData.Close()
             ' COUNT(*) always returns exactly one row, so the If below holds whenever this query
@@ -40,7 +40,7 @@ Module Load_Views_Criptografadas
 
             If qrData.RecordCount > 0 Then
 
-                vetor_View_Cryptografa.Clear()
+                Vetor_View_Cryptografa.Clear()
 
                 Dim nr_Nome As Long = -1
                 Dim nm_objeto As String = ""
@@ -68,16 +68,16 @@ Module Load_Views_Criptografadas
 
                             Do While .EOF = False
 
-                                frm_principal.st_Status.Text = "Aguarde... Carregando Views Gerais Banco de Dados: " & (i + 1) & " de " & Total & "."
+                                frm_Principal.st_Status.Text = "Aguarde... Carregando Views Gerais Banco de Dados: " & (i + 1) & " de " & Total & "."
                                 Application.DoEvents()
 
                                 nm_objeto = .Fields("NAME").Value
                                 ' Each entry takes the form "#name#definition".
-                                vetor_View_Cryptografa.Add("#" & nm_objeto & "#" & .Fields("DEFINITION").Value)
+                                Vetor_View_Cryptografa.Add("#" & nm_objeto & "#" & .Fields("DEFINITION").Value)
 
                                 ' This is computed before i advances, so with 4 views it shows 0,
                                 ' 25, 50, 75.
-                                frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).Cells("Percentual_DB").Value = CInt((i / Total) * 100)
+                                frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Cells("Percentual_DB").Value = CInt((i / Total) * 100)
                                 Application.DoEvents()
 
                                 i += 1
@@ -97,7 +97,7 @@ Module Load_Views_Criptografadas
                     End If
                 End While
 
-                vetor_View_Full_Text.Clear()
+                Vetor_View_Full_Text.Clear()
 
             End If
 
@@ -106,8 +106,8 @@ Module Load_Views_Criptografadas
             System.Windows.Forms.Cursor.Current = Cursors.Default
             ' Only the success path marks the row concluded. On an exception the catch reports it
             ' and the row keeps cor_Download.
-            frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).DefaultCellStyle.BackColor = cor_Concluido
-            frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).Cells("Descricao_DB").Value = "OK. Carregando Views Gerais do Banco de Dados."
+            frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).DefaultCellStyle.BackColor = Cor_Concluido
+            frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Cells("Descricao_DB").Value = "OK. Carregando Views Gerais do Banco de Dados."
 
         Catch ex As Exception
             ' The recordset and the wait cursor are released on failure too.
