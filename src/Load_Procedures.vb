@@ -215,7 +215,7 @@ Module Load_Procedures
 
         Catch ex As Exception
             ' The text is appended to Ds_Erros rather than replacing it, so messages from earlier
-            ' update steps are kept. For this method the entry reads "MÉTODO:  m", then the
+            ' update steps are kept. For this method the entry reads "MÉTODO:  Pegar_Procedures", then the
             ' exception message, each ending with a line break.
             Ds_Erros = Ds_Erros & "MÉTODO:  " & System.Reflection.MethodBase.GetCurrentMethod.Name & vbCrLf & ex.Message & vbCrLf
             ' The exception is handled here and not rethrown. Because Clear has already run, the

@@ -2166,7 +2166,7 @@ Vetor.Add("TBL_CONTABIL_LANCAMENTOS_CTB")
                 End If
             Catch ex As Exception
                 ' This failure goes only to Ds_Erros, not to Trata_Erros as the outer Catch does.
-                ' The method name recorded is "n", the name of this sub. The table name is written
+                ' The method name recorded is "Pegar_Tabelas", the name of this sub. The table name is written
                 ' into the text so the entry can be told apart from the outer error format.
                 Ds_Erros += "MÉTODO: " & System.Reflection.MethodBase.GetCurrentMethod().Name & vbCrLf & "Falha ao Excluir TBL_TRANSPORTES_CONTRATO_CONHECIMENTOS " & ex.Message & vbCrLf
             End Try
@@ -2208,7 +2208,7 @@ Vetor.Add("TBL_CONTABIL_LANCAMENTOS_CTB")
 
         Catch ex As Exception
             ' Ds_Erros grows with +=, so messages from several calls pile up in call order. Each
-            ' entry is headed by the method name "n" and ends with a line break.
+            ' entry is headed by the method name "Pegar_Tabelas" and ends with a line break.
             Ds_Erros += "MÉTODO: " & System.Reflection.MethodBase.GetCurrentMethod().Name & vbCrLf & ex.Message & vbCrLf
             ' The same message is also passed to Trata_Erros with the method name appended. The
             ' version assignment above was skipped, so Ds_Versao_Atual_Database still holds
