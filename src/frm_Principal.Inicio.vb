@@ -326,8 +326,7 @@ Partial Public Class frm_Principal
         ' file becomes "X.dll.bak", the new one takes its name, and the backup is deleted. Any
         ' error for a file is ignored, so that pair is tried again on the next start.
         Dim fileEntries As String() = Directory.GetFiles(My.Application.Info.DirectoryPath, "*_Novo.dll")
-        For Each x As String In fileEntries
-            Dim nomeArquivoNovo As String = x
+        For Each nomeArquivoNovo As String In fileEntries
             Dim nomeArquivoAntigo As String = nomeArquivoNovo.Replace("_Novo.dll", ".dll")
             Try
                 If File.Exists(nomeArquivoAntigo) Then
@@ -559,9 +558,8 @@ Partial Public Class frm_Principal
             With Rst_Cont
                 .ActiveConnection = Variaveis.CnBanco_Arquivos_BD ' CONEXÃO DO EXECUTAVEL
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClient
-                ' ADO raises an error when Open is called on a recordset that is already open
-                ' (State 1).
-                If .State = 1 Then .Close()
+                ' ADO raises an error when Open is called on a recordset that is already open.
+                If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
 
                 ' Quotes in the version are doubled to keep the SQL literal valid.
                 CMD = "SELECT * FROM DBO.TBL_ARQUIVOS WHERE (DS_NOME_ARQUIVO_FULL = 'nAtualizador.exe') AND (DS_VERSAO = '" & Replace(Variaveis.Ds_Versao_Atual_Database, "'", "''") & "')"
@@ -583,7 +581,7 @@ Partial Public Class frm_Principal
                         Exit Sub
                     End If
 
-                    If .State = 1 Then .Close()
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
 
                     CMD = "SELECT * FROM DBO.TBL_ARQUIVOS WHERE (DS_VERSAO = '" & Replace(Variaveis.Ds_Versao_Atual_Database, "'", "''") & "') AND (X_ATUALIZAR = 1)"
                     .Open(CMD, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
@@ -612,10 +610,10 @@ Partial Public Class frm_Principal
                         Call Configura_Tab(tab_Arquivos_Sistema)
 
                         ' The shared counter Variaveis.Nr_Atualizacao_Atual drives the loop. With
-                        ' 3 files Maxvaore is 2, so indices 0, 1 and 2 are downloaded.
-                        Dim Maxvaore As Long = Variaveis.Lista_Grid_Arquivos.Count - 1
+                        ' 3 files Nr_Ultimo_Indice is 2, so indices 0, 1 and 2 are downloaded.
+                        Dim Nr_Ultimo_Indice As Long = Variaveis.Lista_Grid_Arquivos.Count - 1
                         Variaveis.Nr_Atualizacao_Atual = 0
-                        Do While Variaveis.Nr_Atualizacao_Atual <= Maxvaore
+                        Do While Variaveis.Nr_Atualizacao_Atual <= Nr_Ultimo_Indice
                             Call Download_Arquivos_BD(False, Variaveis.Lista_Grid_Arquivos.Item(Variaveis.Nr_Atualizacao_Atual).Arquivo)
                             Variaveis.Nr_Atualizacao_Atual = Variaveis.Nr_Atualizacao_Atual + 1
                         Loop
@@ -629,7 +627,7 @@ Partial Public Class frm_Principal
                     ' files are listed.
                     MsgBox("VERSÃO NÃO DISPONÍVEL NO BANCO DE DADOS!" & vbNewLine & "Versão Solicitada: " & Variaveis.Ds_Versao_Atual_Database, vbExclamation, My.Application.Info.Title)
                 End If
-                If .State = 1 Then .Close()
+                If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
             End With
             Rst_Cont = Nothing
 
