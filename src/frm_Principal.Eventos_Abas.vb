@@ -23,12 +23,12 @@ Partial Public Class frm_Principal
 
     Private Sub cmb_Versoes_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmb_Versoes.SelectedIndexChanged
         ' Exact, case-sensitive text match against the installed version.
-        Dim br As Boolean = cmb_Versoes.SelectedItem.ToString = Variaveis.Ds_Versao_Atual_Database
+        Dim X_Versao_Atual As Boolean = cmb_Versoes.SelectedItem.ToString = Variaveis.Ds_Versao_Atual_Database
 
         ' Re-update is allowed only for the installed version. Unticking keeps a disabled box from
         ' staying checked.
-        cbReatualizarBaseDados.Enabled = br
-        If Not br Then _
+        cbReatualizarBaseDados.Enabled = X_Versao_Atual
+        If Not X_Versao_Atual Then _
             cbReatualizarBaseDados.Checked = False
 
     End Sub

@@ -12,9 +12,9 @@ Partial Public Class frm_Principal
             Variaveis.Lista_Download.Clear()
             Variaveis.Lista_Grid_Banco_Dados.Clear()
 
-            Dim arquivoExecutou = File.Exists(My.Application.Info.DirectoryPath + String.Format("\{0}", _nomeArquivoVerificacaoAtualizacaoBase))
+            Dim maquinaServidor = File.Exists(My.Application.Info.DirectoryPath + String.Format("\{0}", _nomeArquivoVerificacaoAtualizacaoBase))
 
-            If arquivoExecutou Then
+            If maquinaServidor Then
                 Variaveis.Lista_Download.Add(New Arquivos_Atualizacao("Atualizar Base de Dados", True))
                 Variaveis.Lista_Download.Add(New Arquivos_Atualizacao("Servidor de Aplicação", "ServerApp.zip", Tipos.TBackup.Arquivo))
 
@@ -79,7 +79,7 @@ Partial Public Class frm_Principal
             End If
 
             dgv_Banco_Dados.DataSource = Variaveis.Lista_Grid_Banco_Dados
-            If arquivoExecutou Then
+            If maquinaServidor Then
                 Variaveis.Lista_Download.Add(New Arquivos_Atualizacao("Interface de Dados Mivorio", "ApiEmpresarial.zip", Tipos.TBackup.Arquivo))
             End If
 
