@@ -397,9 +397,9 @@ Partial Public Class frm_Principal
         xmlDoc.Load(Variaveis.Diretorio_nMivorio & "\conexao.xml")
         ' The tag name must match the file exactly, including the "conection_" spelling. Only the
         ' first matching element is used, and "" is returned when none exists.
-        Dim Nome_Arq_Conexao As XmlNodeList = xmlDoc.GetElementsByTagName(("conection_" & cmb_Conexao.SelectedItem))
-        For Each Nome_BD As XmlElement In Nome_Arq_Conexao
-            Return Nome_BD.Item("bd").InnerText
+        Dim Elementos_Conexao As XmlNodeList = xmlDoc.GetElementsByTagName("conection_" & cmb_Conexao.SelectedItem)
+        For Each Elemento_Conexao As XmlElement In Elementos_Conexao
+            Return Elemento_Conexao.Item("bd").InnerText
         Next
         Return ""
     End Function
