@@ -106,20 +106,20 @@ Partial Public Class frm_Principal
             Call Arquivo_Log_Database(True, False)
             Thread.Sleep(500)
 
-            Dim TO_UserName As String = "updates.support@mail.example"
-            Dim TO_Password As String = "SMTP_PASSWORD_PLACEHOLDER"
-            Dim TO_SmtpServer As String = "smtp.gmail.com"
-            Dim TO_Port = 587
-            Dim FROM_UserName As String = "support@vendor.example"
+            Dim SMTP_UserName As String = "updates.support@mail.example"
+            Dim SMTP_Password As String = "SMTP_PASSWORD_PLACEHOLDER"
+            Dim SMTP_Server As String = "smtp.gmail.com"
+            Dim SMTP_Port = 587
+            Dim Destinatario_UserName As String = "support@vendor.example"
 
-            Dim client As New SmtpClient(TO_SmtpServer, TO_Port)
+            Dim client As New SmtpClient(SMTP_Server, SMTP_Port)
             client.EnableSsl = True
 
             st_Status.Text = "Aguarde... Enviando Detalhes da Atualização."
             Application.DoEvents()
 
-            Dim from As MailAddress = New MailAddress(TO_UserName, "Empresa CNPJ Nr.: " & Nr_CNPJ)
-            Dim [to] As MailAddress = New MailAddress(FROM_UserName, FROM_UserName)
+            Dim from As MailAddress = New MailAddress(SMTP_UserName, "Empresa CNPJ Nr.: " & Nr_CNPJ)
+            Dim [to] As MailAddress = New MailAddress(Destinatario_UserName, Destinatario_UserName)
             Dim msg As New MailMessage(from, [to])
 
             Dim Sistema_Operacional As String = My.Computer.Info.OSFullName
@@ -156,8 +156,7 @@ Partial Public Class frm_Principal
                 msg.Attachments.Add(New Attachment(My.Application.Info.DirectoryPath & "\Opcoes_Atualizacao.txt"))
             End If
 
-            Dim Key As New System.Net.NetworkCredential(TO_UserName, TO_Password, "")
-            client.Credentials = Key
+            client.Credentials = New System.Net.NetworkCredential(SMTP_UserName, SMTP_Password, "")
 
             ' A send failure shows the error, resets the status and returns without the success
             ' message.
@@ -212,7 +211,7 @@ Partial Public Class frm_Principal
             ' was.
             dgv_Banco_Dados.Rows(0).DefaultCellStyle.BackColor = Cor_Concluido
             dgv_Banco_Dados.Rows(0).Cells("Descricao_DB").Value = "OK... Atualizando Banco de Dados."
-            dgv_Banco_Dados.Rows(0).Cells("Percentual_DB").Value = CInt(100)
+            dgv_Banco_Dados.Rows(0).Cells("Percentual_DB").Value = 100
 
             Application.DoEvents()
         Catch ex As Exception
@@ -251,9 +250,7 @@ Partial Public Class frm_Principal
                         recordSet.CursorLocation = CursorLocationEnum.adUseClient
                         ' Single quotes are doubled so that an apostrophe in the file stays inside
                         ' the SQL literal.
-                        Dim cmd As String = String.Format("SELECT CD_CEST FROM TBL_MATERIAIS_CEST WHERE CD_CEST = '{0}'", codigoCest.Replace("'", "''"))
-                        recordSet.Open(cmd, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
-                        cmd = String.Empty
+                        recordSet.Open(String.Format("SELECT CD_CEST FROM TBL_MATERIAIS_CEST WHERE CD_CEST = '{0}'", codigoCest.Replace("'", "''")), , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
 
                         ' CD_CEST is the key. An existing code is updated, otherwise it is
                         ' inserted. If the file lists the same code twice, the later line wins.
@@ -279,9 +276,9 @@ Partial Public Class frm_Principal
             ' The value is a row count, not a maximum. If any of the three adjustment codes
             ' already exists, nothing is inserted, so running the update again does not add the
             ' rows a second time.
-            Dim maxCodigoOperacaoFiscalJaNovo As Integer = retornarValorConsulta(Of Integer)("SELECT COUNT(*) FROM TBL_OPERACAO_FISCAL WHERE DS_CODIGO_AJUSTE_OPERACAO IN ('PR800000', 'PR810051', 'PR840014')", 0, False)
+            Dim quantidadeCodigosAjuste As Integer = retornarValorConsulta(Of Integer)("SELECT COUNT(*) FROM TBL_OPERACAO_FISCAL WHERE DS_CODIGO_AJUSTE_OPERACAO IN ('PR800000', 'PR810051', 'PR840014')", 0, False)
 
-            If maxCodigoOperacaoFiscalJaNovo = 0 Then
+            If quantidadeCodigosAjuste = 0 Then
                 Call AtualizarDadosOperacaoFiscal()
             End If
 
@@ -301,7 +298,7 @@ Partial Public Class frm_Principal
             For i As Integer = 1 To vetorOperacoes.Length
                 ' The statement opens the value list and supplies only the key and a comma, so
                 ' element i - 1 must hold the remaining column values and the closing parenthesis.
-                queryAlterada = query & " ( " & maxCodigoOperacaoFiscal + i & "," & RetornaVetorOperacao()(i - 1).ToString
+                queryAlterada = query & " ( " & maxCodigoOperacaoFiscal + i & "," & vetorOperacoes(i - 1)
 
                 CnBanco.Execute(queryAlterada)
             Next
