@@ -80,10 +80,6 @@ Partial Public Class frm_Principal
 
     Private Function X_Versao_Banco_Cliente_Desatualizada(ByVal versaoCliente As Versao, ByVal versaoAtualizador As Versao) As Boolean
 
-        Dim X_Base_Cliente_Desatualizada As Boolean
-
-        X_Base_Cliente_Desatualizada = False
-
         If versaoCliente.Equals(versaoAtualizador) Then
             Return False
         End If
@@ -98,7 +94,7 @@ Partial Public Class frm_Principal
             Return True
         End If
 
-        Return X_Base_Cliente_Desatualizada
+        Return False
     End Function
 
     Private Function Obter_Versao(versao As String) As Versao
@@ -270,11 +266,7 @@ Partial Public Class frm_Principal
 
             If processosNServerApp.Length > 0 Then
 
-                Dim processCount = 0
-
-                processCount = Process.GetProcessesByName(serverApp).Count()
-
-                If processCount <= 0 Then
+                If Process.GetProcessesByName(serverApp).Count() <= 0 Then
 
                     existeAplicacao = False
 
@@ -535,7 +527,7 @@ Partial Public Class frm_Principal
 
             If File.Exists(caminho) Then
 
-                Dim assemblyNpgsql As Assembly = Assembly.LoadFrom(caminho)
+                Assembly.LoadFrom(caminho)
 
             End If
 
@@ -735,8 +727,7 @@ Partial Public Class frm_Principal
 
                     For Each proc In processosBat
                         Try
-                            Dim p = Process.GetProcessById(proc.ProcessId)
-                            p.Kill()
+                            Process.GetProcessById(proc.ProcessId).Kill()
                         Catch
 
                         End Try
@@ -759,7 +750,7 @@ Partial Public Class frm_Principal
             sb.AppendLine(":swap")
 
             For Each dllNova In dllsPendentes
-                Dim dllOriginal As String = dllNova.Replace("_" & "Novo.dll", ".dll")
+                Dim dllOriginal As String = dllNova.Replace("_Novo.dll", ".dll")
                 Dim nomeOriginal As String = Path.GetFileName(dllOriginal)
                 Dim nomeAntigo As String = Path.GetFileName(dllOriginal) & ".bak"
 
