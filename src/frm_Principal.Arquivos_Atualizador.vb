@@ -6,7 +6,7 @@ Imports nAtualizador.Procedures
 Partial Public Class frm_Principal
     Inherits System.Windows.Forms.Form
 
-    Private Sub X_Atualizar_Somente_Database_CheckedChanged(sender As Object, e As EventArgs) Handles cbReatualizarBaseDados.CheckedChanged
+    Private Sub cbReatualizarBaseDados_CheckedChanged(sender As Object, e As EventArgs) Handles cbReatualizarBaseDados.CheckedChanged
         Try
             For iIndex = 0 To clb_Opcoes.Items.Count - 1
                 clb_Opcoes.SetItemChecked(iIndex, False)
@@ -390,7 +390,7 @@ Partial Public Class frm_Principal
     End Sub
 
     Private Sub btn_Finalizar_Click(sender As Object, e As EventArgs) Handles btn_Finalizar.Click
-        windows.Forms.Application.Exit()
+        Windows.Forms.Application.Exit()
     End Sub
 
     Private Sub lkb_Salvar_Configuracoes_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lkb_Salvar_Configuracoes.LinkClicked
