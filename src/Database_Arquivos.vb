@@ -107,7 +107,7 @@ Module Database_Arquivos
                 ' depend on it.
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
-                If .State = 1 Then
+                If .State = ADODB.ObjectStateEnum.adStateOpen Then
                     .Close()
                 End If
 
@@ -148,7 +148,7 @@ Module Database_Arquivos
                     frm_Principal.st_Status.Text = "Aguarde... Buscando Tabela Arquivos BD."
                     Application.DoEvents()
 
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         .Close()
                     End If
 
@@ -181,7 +181,7 @@ Module Database_Arquivos
         Catch ex As Exception
 
             frm_Principal.Cursor = Cursors.Default
-            If TRs IsNot Nothing AndAlso TRs.State = 1 Then TRs.Close()
+            If TRs IsNot Nothing AndAlso TRs.State = ADODB.ObjectStateEnum.adStateOpen Then TRs.Close()
             ' Failures are appended to Ds_Erros instead of being raised, so the caller continues.
             Ds_Erros += "MÉTODO: " + System.Reflection.MethodBase.GetCurrentMethod().Name + vbCrLf & _
                         "Falha ao Gerar Database Arquivos BD - " + ex.Message + vbCrLf

@@ -100,7 +100,7 @@ Module Database_Atualizacao
         Try
             If versaoAtualDatabase > 0 AndAlso versaoAtualDatabase < 1216 Then
 
-                If CnBanco_Limpa.State <> 1 Then
+                If CnBanco_Limpa.State <> ADODB.ObjectStateEnum.adStateOpen Then
                     Trata_Erros("BANCO DE DADOS DE REFERÊNCIA NÃO CONECTADO!" & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, False)
                     Return "error"
                 End If

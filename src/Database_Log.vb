@@ -118,7 +118,7 @@ Module Database_Log
             ' as "not found".
             mRecordset_DB.CursorLocation = CursorLocationEnum.adUseClient
 
-            If mRecordset_DB.State = 1 Then mRecordset_DB.Close()
+            If mRecordset_DB.State = ADODB.ObjectStateEnum.adStateOpen Then mRecordset_DB.Close()
             Tabela = "SELECT * FROM SYS.SYSDATABASES WHERE NAME = '" & Replace(Nome_Database_Log, "'", "''") & "'"
             mRecordset_DB.Open(Tabela, , CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
             Tabela = String.Empty
@@ -171,7 +171,7 @@ Module Database_Log
 
                 frm_Principal.st_Status.Text = "Aguarde... Buscando Tabela Log."
                 Application.DoEvents()
-                If mRecordset_DB.State = 1 Then mRecordset_DB.Close()
+                If mRecordset_DB.State = ADODB.ObjectStateEnum.adStateOpen Then mRecordset_DB.Close()
                 ' INFORMATION_SCHEMA here is that of the history database, since the connection
                 ' was just switched to it.
                 Tabela = "SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'TBL_LOG'"
@@ -202,7 +202,7 @@ Module Database_Log
 
                 frm_Principal.st_Status.Text = "Aguarde... Buscando View Log."
                 Application.DoEvents()
-                If mRecordset_DB.State = 1 Then mRecordset_DB.Close()
+                If mRecordset_DB.State = ADODB.ObjectStateEnum.adStateOpen Then mRecordset_DB.Close()
                 Tabela = "SELECT * FROM INFORMATION_SCHEMA.VIEWS WHERE TABLE_NAME = 'SEL_LOG'"
                 mRecordset_DB.Open(Tabela, , CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
                 Tabela = String.Empty
@@ -225,7 +225,7 @@ Module Database_Log
             End If
             ' Both branches have switched CnBanco_Log to the history database by now.
             Deleta_E_Recria_Tabelas_Ja_Existentes_De_Log()
-            If mRecordset_DB.State = 1 Then mRecordset_DB.Close()
+            If mRecordset_DB.State = ADODB.ObjectStateEnum.adStateOpen Then mRecordset_DB.Close()
             ' The copy is all-or-nothing per source database. Once any row from it has
             ' CD_LOG_EMPRESARIAL > 0, this step is skipped, and entries added to the source later
             ' are not copied here.
@@ -249,7 +249,7 @@ Module Database_Log
             frm_Principal.Cursor = Cursors.Default
         Catch ex As Exception
             frm_Principal.Cursor = Cursors.Default
-            If v_Objeto IsNot Nothing AndAlso v_Objeto.State = 1 Then v_Objeto.Close()
+            If v_Objeto IsNot Nothing AndAlso v_Objeto.State = ADODB.ObjectStateEnum.adStateOpen Then v_Objeto.Close()
             Ds_Erros = Ds_Erros & "MÉTODO: " & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbCrLf &
                                                                                              "Falha ao Gerar Database Log - " & ex.Message & vbCrLf
         End Try

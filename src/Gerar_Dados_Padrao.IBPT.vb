@@ -152,10 +152,10 @@ Partial Module Gerar_Dados_Padrao
                         Valores = Split(Ds_Linha_Arquivo_IBPT_NCM, ";")
                         ' Only lines marked "0" are applied to the NCM table.
                         If Valores(2) = "0" Then
-                            ' State 1 means the recordset is still open from the previous line. It
+                            ' The recordset may still be open from the previous line. It
                             ' must be closed before Open is called again.
                             Select Case .State
-                                Case 1
+                                Case ADODB.ObjectStateEnum.adStateOpen
                                     .Close()
                             End Select
                             ' Single quotes in the code are doubled so the literal stays valid
@@ -176,7 +176,7 @@ Partial Module Gerar_Dados_Padrao
                     End With
                     Ds_Linha_Arquivo_IBPT_NCM = Lnh_Arquivo_IBPT_NCM.ReadLine
                 Loop
-                If Rst_Local.State = 1 Then Rst_Local.Close()
+                If Rst_Local.State = ADODB.ObjectStateEnum.adStateOpen Then Rst_Local.Close()
             End If
             Lnh_Arquivo_IBPT_NCM.Close()
             Lnh_Arquivo_IBPT_NCM = Nothing
@@ -233,7 +233,7 @@ Partial Module Gerar_Dados_Padrao
                         ' load reads.
                         If Valores(2) = "1" Then
                             Select Case .State
-                                Case 1
+                                Case ADODB.ObjectStateEnum.adStateOpen
                                     .Close()
                             End Select
                             ' Quotes in the code are doubled for the SQL literal.
@@ -252,7 +252,7 @@ Partial Module Gerar_Dados_Padrao
                     End With
                     Ds_Linha_Arquivo_IBPT_NBS = Lnh_Arquivo_IBPT_NBS.ReadLine
                 Loop
-                If Rst_Local.State = 1 Then Rst_Local.Close()
+                If Rst_Local.State = ADODB.ObjectStateEnum.adStateOpen Then Rst_Local.Close()
             End If
             Lnh_Arquivo_IBPT_NBS.Close()
             Lnh_Arquivo_IBPT_NBS = Nothing

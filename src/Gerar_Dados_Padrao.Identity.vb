@@ -27,7 +27,7 @@ Partial Module Gerar_Dados_Padrao
             ' A client-side cursor makes RecordCount the real row count, since server-side cursors
             ' can report -1.
             .CursorLocation = CursorLocationEnum.adUseClient
-            If .State = 1 Then .Close()
+            If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
 
             ' Single quotes in the name are doubled so it stays one SQL string literal.
             SQLQuery = "SELECT COLUMN_NAME, TABLE_NAME " & _

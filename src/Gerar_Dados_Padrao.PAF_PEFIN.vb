@@ -158,7 +158,7 @@ Partial Module Gerar_Dados_Padrao
                 frm_Principal.st_Status.Text = "Aguarde... Buscando Códigos PEFIN - Baixas [Remoto]."
                 System.Windows.Forms.Application.DoEvents()
 
-                If .State = 1 Then .Close()
+                If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
 
                 Ds_SQL = "SELECT CD_MOTIVO_BAIXA, DS_MOTIVO_BAIXA, DS_OBS FROM DBO.TBL_FINANCEIRO_PEFIN_MOTIVO_BAIXAS"
 
@@ -175,7 +175,7 @@ Partial Module Gerar_Dados_Padrao
                     frm_Principal.st_Status.Text = "Aguarde... Buscando Códigos PEFIN - Baixas [Local]."
                     System.Windows.Forms.Application.DoEvents()
 
-                    If .State = 1 Then .Close()
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
 
                     Ds_SQL = "SELECT CD_MOTIVO_BAIXA, DS_MOTIVO_BAIXA, DS_OBS FROM DBO.TBL_FINANCEIRO_PEFIN_MOTIVO_BAIXAS"
 
@@ -239,7 +239,7 @@ Partial Module Gerar_Dados_Padrao
                 frm_Principal.st_Status.Text = "Aguarde... Buscando Códigos PEFIN - Naturezas [Remoto]."
                 System.Windows.Forms.Application.DoEvents()
 
-                If .State = 1 Then .Close()
+                If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
 
                 Ds_SQL = "SELECT CD_PEFIN_NATUREZA, DS_NATUREZA, DS_ABREVIACAO, DS_ABREVIACAO_CURTA FROM DBO.TBL_FINANCEIRO_PEFIN_NATUREZAS"
 
@@ -256,7 +256,7 @@ Partial Module Gerar_Dados_Padrao
                     frm_Principal.st_Status.Text = "Aguarde... Buscando Códigos PEFIN - Naturezas [Local]."
                     System.Windows.Forms.Application.DoEvents()
 
-                    If .State = 1 Then .Close()
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
 
                     Ds_SQL = "SELECT CD_PEFIN_NATUREZA, DS_NATUREZA, DS_ABREVIACAO, DS_ABREVIACAO_CURTA FROM DBO.TBL_FINANCEIRO_PEFIN_NATUREZAS"
 
