@@ -261,7 +261,7 @@ Module Database_Arquivos
     ''' </summary>
     Public Sub Set_Arquivo_BD(ByVal Path_Arquivo As String, _
                                     ByVal Nome_Arquivo As String, _
-                                    ByVal Tipos As Tipos.TBackup, _
+                                    ByVal Tipo_Backup As Tipos.TBackup, _
                                     ByVal Pasta_Backup As String)
 
         Try
@@ -333,7 +333,7 @@ Module Database_Arquivos
                 .Fields("DS_VERSAO").Value = Ds_Versao_Atual_Database
                 .Fields("DS_VERSAO_ATUALIZADOR").Value = Ds_Versao_Atualizador_Local
                 .Fields("DS_PASTA_BACKUP").Value = Pasta_Backup
-                .Fields("NR_TIPO_BACKUP").Value = Tipos
+                .Fields("NR_TIPO_BACKUP").Value = Tipo_Backup
                 .Fields("X_ATUALIZAR").Value = X_Atualizar
                 .Fields("DT_VERSAO").Value = Busca_DataHora_Servidor(1)
 
@@ -442,8 +442,6 @@ Module Database_Arquivos
 
                         Dim Bytes As Byte() = .Fields("IM_ARQUIVO").Value
 
-                        Dim Str_nMem As MemoryStream = New MemoryStream(Bytes)
-
                         '---------------------------------------------------------------------------
                         'Exclui o Arquivo do Diretório
 
@@ -457,12 +455,10 @@ Module Database_Arquivos
                         ' keeps a shorter new file from keeping the old file's trailing bytes.
                         Dim Str_Stream As FileStream = New FileStream(Diretorio_nMivorio & "\" & .Fields("DS_NOME_ARQUIVO_FULL").Value, FileMode.OpenOrCreate, FileAccess.ReadWrite)
 
-                        ' Str_nMem wraps Bytes, so its length equals the array length.
-                        Str_Stream.Write(Bytes, 0, Str_nMem.Length)
+                        Str_Stream.Write(Bytes, 0, Bytes.Length)
 
                         Str_Stream.Close()
 
-                        Str_nMem = Nothing
                         Bytes = Nothing
 
                         frm_Principal.dgv_Arquivos.Rows(Nr_Atualizacao_Atual).DefaultCellStyle.BackColor = Cor_Concluido
@@ -472,19 +468,19 @@ Module Database_Arquivos
 
                         ' The backup type is read per record after its file is written. 1, 2 and 3
                         ' pick the backup routine, and any other value runs none.
-                        If CInt(.Fields("NR_TIPO_BACKUP").Value) = 1 Then
+                        If CInt(.Fields("NR_TIPO_BACKUP").Value) = Tipos.TBackup.Arquivo Then
 
                             Call Backup_Arquivos()
 
                         End If
 
-                        If CInt(.Fields("NR_TIPO_BACKUP").Value) = 2 Then
+                        If CInt(.Fields("NR_TIPO_BACKUP").Value) = Tipos.TBackup.Diretorio Then
 
                             Call Backup_Diretorio()
 
                         End If
 
-                        If CInt(.Fields("NR_TIPO_BACKUP").Value) = 3 Then
+                        If CInt(.Fields("NR_TIPO_BACKUP").Value) = Tipos.TBackup.Pasta Then
 
                             Call Backup_Pasta()
 
