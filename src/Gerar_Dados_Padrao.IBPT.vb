@@ -74,17 +74,17 @@ Partial Module Gerar_Dados_Padrao
                 rst2.Open(Ds_Cmd, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
                 Ds_Cmd = String.Empty
                 If rst2.RecordCount > 0 Then
-                    Dim Cd_Fornecedor As Long = 0
+                    Dim Cd_Cliente As Long = 0
                     Dim Ds_Script As String = ""
                     frm_Principal.st_Status.Text = "Aguarde... Gerando Script Data Última/Valor Venda."
                     Application.DoEvents()
                     Do While Not rst2.EOF
-                        If Cd_Fornecedor <> rst2!CD_CLIENTE.Value Then
+                        If Cd_Cliente <> rst2!CD_CLIENTE.Value Then
                             ' Same rule as for purchases. The first row per client is the newest
                             ' invoice, because rows are sorted by DT_EMISSAO descending.
                             Ds_Script = Ds_Script & " " & "UPDATE DBO.TBL_ENTIDADES SET VL_ULTIMA_VENDA = " & Replace(CDbl(rst2!VL_TOTAL.Value), ",", ".") & ", DT_ULTIMA_VENDA = '" & Format(CDate(rst2!DT_EMISSAO.Value), "yyMMdd") & "' WHERE CD_ENTIDADE = " & rst2!CD_CLIENTE.Value & " " & vbNewLine
                         End If
-                        Cd_Fornecedor = rst2!CD_CLIENTE.Value
+                        Cd_Cliente = rst2!CD_CLIENTE.Value
                         rst2.MoveNext()
                     Loop
                     If Not Ds_Script = "" Then
@@ -127,7 +127,7 @@ Partial Module Gerar_Dados_Padrao
             Rq_Arquivo_IBPT_NCM = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("nAtualizador.IBPT.txt")
             Lnh_Arquivo_IBPT_NCM = New System.IO.StreamReader(Rq_Arquivo_IBPT_NCM)
             Ds_Arquivo_IBPT_NCM = Lnh_Arquivo_IBPT_NCM.ReadToEnd()
-            Qt_Linhas_Arquivo_IBPT_NCM = CType(Ds_Arquivo_IBPT_NCM.Split(CType(vbCr, Char)).Length, Long)
+            Qt_Linhas_Arquivo_IBPT_NCM = Ds_Arquivo_IBPT_NCM.Split(CType(vbCr, Char)).Length
             ' The resource is opened again so that ReadLine starts from the first line. The first
             ' reader, and its stream, are closed.
             Lnh_Arquivo_IBPT_NCM.Close()
@@ -212,7 +212,7 @@ Partial Module Gerar_Dados_Padrao
             Rq_Arquivo_IBPT_NBS = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("nAtualizador.IBPT.txt")
             Lnh_Arquivo_IBPT_NBS = New System.IO.StreamReader(Rq_Arquivo_IBPT_NBS)
             Ds_Arquivo_IBPT_NBS = Lnh_Arquivo_IBPT_NBS.ReadToEnd()
-            Qt_Linhas_Arquivo_IBPT_NBS = CType(Ds_Arquivo_IBPT_NBS.Split(CType(vbCr, Char)).Length, Long)
+            Qt_Linhas_Arquivo_IBPT_NBS = Ds_Arquivo_IBPT_NBS.Split(CType(vbCr, Char)).Length
             Lnh_Arquivo_IBPT_NBS.Close()
             Rq_Arquivo_IBPT_NBS = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("nAtualizador.IBPT.txt")
             Lnh_Arquivo_IBPT_NBS = New System.IO.StreamReader(Rq_Arquivo_IBPT_NBS)
