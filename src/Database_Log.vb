@@ -6,7 +6,7 @@ Module Database_Log
     ''' database's log entries into it once. Errors go into Ds_Erros and are not rethrown.
     ''' </summary>
     Public Sub Verifica_Database_Log()
-        Dim v_Objeto As New ADODB.Recordset
+        Dim mRecordset_DB As New ADODB.Recordset
         Try
             frm_Principal.st_Status.Text = "Aguarde... Verificando Diretório Database Log."
             Application.DoEvents()
@@ -24,7 +24,7 @@ Module Database_Log
             frm_Principal.st_Status.Text = "Aguarde... Verificando Database Log."
             Application.DoEvents()
 
-            Dim Tabela As String = ""
+            Dim Sql As String = ""
             ' Example: a business database "nGestao" gets the history database
             ' "nGestao_Historico_Dados".
             Dim Nome_Database_Log As String = CnBanco.DefaultDatabase & "_Historico_Dados"
@@ -36,10 +36,10 @@ Module Database_Log
                     " LOG ON  " & vbCrLf &
                     "( NAME = N'" & Nome_Database_Log & "_Log', FILENAME = N'" & Diretorio_nMivorio & "\Database\Log\" & Nome_Database_Log & "_Log.LDF', MAXSIZE = UNLIMITED, FILEGROWTH = 10%)"
 
-            Dim UDF As String = ""
+            Dim Parametros_Database_Log As String = ""
             ' Sent as one batch, and only right after the database is created. An existing history
             ' database keeps its current options.
-            UDF = "ALTER DATABASE [" & Nome_Database_Log & "] SET COMPATIBILITY_LEVEL = 90 " & vbCrLf &
+            Parametros_Database_Log = "ALTER DATABASE [" & Nome_Database_Log & "] SET COMPATIBILITY_LEVEL = 90 " & vbCrLf &
                    "ALTER  DATABASE [" & Nome_Database_Log & "] SET ANSI_NULL_DEFAULT OFF  " & vbCrLf &
                    "ALTER  DATABASE [" & Nome_Database_Log & "] SET ANSI_NULLS OFF  " & vbCrLf &
                    "ALTER  DATABASE [" & Nome_Database_Log & "] SET ANSI_PADDING OFF  " & vbCrLf &
@@ -109,19 +109,18 @@ Module Database_Log
             ' Each statement runs in its own Try with errors ignored. On a table created from
             ' TBL_LOG the column already exists, so the ALTER fails silently. Only a TBL_LOG
             ' lacking the column receives it.
-            Dim VIEW_LOG_DS_DATABASE_LOG() As String = {"ALTER TABLE [dbo].[TBL_LOG] " & vbCrLf &
+            Dim TBL_LOG_DS_DATABASE_LOG() As String = {"ALTER TABLE [dbo].[TBL_LOG] " & vbCrLf &
                                                          "ADD [DS_DATABASE_LOG] [varchar](50) DEFAULT 'nGestao' NOT NULL "}
 
-            Dim mRecordset_DB As ADODB.Recordset = v_Objeto
             mRecordset_DB.ActiveConnection = CnBanco_Log
             ' A client-side cursor makes RecordCount a real count. Every check below treats <= 0
             ' as "not found".
             mRecordset_DB.CursorLocation = CursorLocationEnum.adUseClient
 
             If mRecordset_DB.State = ADODB.ObjectStateEnum.adStateOpen Then mRecordset_DB.Close()
-            Tabela = "SELECT * FROM SYS.SYSDATABASES WHERE NAME = '" & Replace(Nome_Database_Log, "'", "''") & "'"
-            mRecordset_DB.Open(Tabela, , CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
-            Tabela = String.Empty
+            Sql = "SELECT * FROM SYS.SYSDATABASES WHERE NAME = '" & Replace(Nome_Database_Log, "'", "''") & "'"
+            mRecordset_DB.Open(Sql, , CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
+            Sql = String.Empty
 
             ' The order matters: create the database, set its options, create the table, add its
             ' default, reconnect, alter, then create the view last.
@@ -132,7 +131,7 @@ Module Database_Log
 
                 frm_Principal.st_Status.Text = "Aguarde... Atualizando Database Log."
                 Application.DoEvents()
-                CnBanco_Log.Execute(UDF)
+                CnBanco_Log.Execute(Parametros_Database_Log)
 
                 frm_Principal.st_Status.Text = "Aguarde... Criando Tabela Log."
                 Application.DoEvents()
@@ -150,10 +149,10 @@ Module Database_Log
                 mRecordset_DB.ActiveConnection = CnBanco_Log
 
                 Dim v_Cont As Long
-                For v_Cont = 0 To VIEW_LOG_DS_DATABASE_LOG.Length - 1
+                For v_Cont = 0 To TBL_LOG_DS_DATABASE_LOG.Length - 1
                     Try
                         frm_Principal.st_Status.Text = "Aguarde... Alterações Database Log."
-                        CnBanco_Log.Execute(VIEW_LOG_DS_DATABASE_LOG(v_Cont))
+                        CnBanco_Log.Execute(TBL_LOG_DS_DATABASE_LOG(v_Cont))
                     Catch
 
                     End Try
@@ -174,9 +173,9 @@ Module Database_Log
                 If mRecordset_DB.State = ADODB.ObjectStateEnum.adStateOpen Then mRecordset_DB.Close()
                 ' INFORMATION_SCHEMA here is that of the history database, since the connection
                 ' was just switched to it.
-                Tabela = "SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'TBL_LOG'"
-                mRecordset_DB.Open(Tabela, , CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
-                Tabela = String.Empty
+                Sql = "SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'TBL_LOG'"
+                mRecordset_DB.Open(Sql, , CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
+                Sql = String.Empty
 
                 If mRecordset_DB.RecordCount <= 0 Then
 
@@ -190,11 +189,11 @@ Module Database_Log
                 End If
 
                 Dim v_Cont2 As Long
-                For v_Cont2 = 0 To VIEW_LOG_DS_DATABASE_LOG.Length - 1
+                For v_Cont2 = 0 To TBL_LOG_DS_DATABASE_LOG.Length - 1
                     Try
                         frm_Principal.st_Status.Text = "Aguarde... Alterações Database Log."
                         Application.DoEvents()
-                        CnBanco_Log.Execute(VIEW_LOG_DS_DATABASE_LOG(v_Cont2))
+                        CnBanco_Log.Execute(TBL_LOG_DS_DATABASE_LOG(v_Cont2))
                     Catch
 
                     End Try
@@ -203,9 +202,9 @@ Module Database_Log
                 frm_Principal.st_Status.Text = "Aguarde... Buscando View Log."
                 Application.DoEvents()
                 If mRecordset_DB.State = ADODB.ObjectStateEnum.adStateOpen Then mRecordset_DB.Close()
-                Tabela = "SELECT * FROM INFORMATION_SCHEMA.VIEWS WHERE TABLE_NAME = 'SEL_LOG'"
-                mRecordset_DB.Open(Tabela, , CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
-                Tabela = String.Empty
+                Sql = "SELECT * FROM INFORMATION_SCHEMA.VIEWS WHERE TABLE_NAME = 'SEL_LOG'"
+                mRecordset_DB.Open(Sql, , CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
+                Sql = String.Empty
 
                 If mRecordset_DB.RecordCount <= 0 Then
                     frm_Principal.st_Status.Text = "Aguarde... Atualizando Tabela Log."
@@ -229,9 +228,9 @@ Module Database_Log
             ' The copy is all-or-nothing per source database. Once any row from it has
             ' CD_LOG_EMPRESARIAL > 0, this step is skipped, and entries added to the source later
             ' are not copied here.
-            Tabela = "SELECT TOP 1 CD_LOG FROM TBL_LOG WHERE CD_LOG_EMPRESARIAL > 0 AND DS_DATABASE_LOG = '" & Replace(CnBanco.DefaultDatabase, "'", "''") & "'"
-            mRecordset_DB.Open(Tabela, , CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
-            Tabela = String.Empty
+            Sql = "SELECT TOP 1 CD_LOG FROM TBL_LOG WHERE CD_LOG_EMPRESARIAL > 0 AND DS_DATABASE_LOG = '" & Replace(CnBanco.DefaultDatabase, "'", "''") & "'"
+            mRecordset_DB.Open(Sql, , CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
+            Sql = String.Empty
 
             If mRecordset_DB.RecordCount <= 0 Then
                 ' The source CD_LOG goes into CD_LOG_EMPRESARIAL. DT_LOG is copied explicitly, so
@@ -243,13 +242,12 @@ Module Database_Log
 
             End If
             mRecordset_DB.Close()
-            v_Objeto = Nothing
             mRecordset_DB = Nothing
 
             frm_Principal.Cursor = Cursors.Default
         Catch ex As Exception
             frm_Principal.Cursor = Cursors.Default
-            If v_Objeto IsNot Nothing AndAlso v_Objeto.State = ADODB.ObjectStateEnum.adStateOpen Then v_Objeto.Close()
+            If mRecordset_DB IsNot Nothing AndAlso mRecordset_DB.State = ADODB.ObjectStateEnum.adStateOpen Then mRecordset_DB.Close()
             Ds_Erros = Ds_Erros & "MÉTODO: " & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbCrLf &
                                                                                              "Falha ao Gerar Database Log - " & ex.Message & vbCrLf
         End Try
