@@ -18,11 +18,11 @@ Partial Module Gerar_Dados_Padrao
     ''' table has that name.
     ''' </summary>
     Public Function Atualizar_Tabela_Rename(ByVal Ds_Tabela As String) As Boolean
-        Dim Funcionou_SQL As Boolean = True
+        Dim X_Sem_Identity As Boolean = True
         Dim SQLQuery As String = ""
 
-        Dim eTabela As ADODB.Recordset = New ADODB.Recordset
-        With eTabela
+        Dim Rst_Tabela As ADODB.Recordset = New ADODB.Recordset
+        With Rst_Tabela
             .ActiveConnection = Variaveis.CnBanco
             ' A client-side cursor makes RecordCount the real row count, since server-side cursors
             ' can report -1.
@@ -41,14 +41,14 @@ Partial Module Gerar_Dados_Padrao
             SQLQuery = String.Empty
 
             If .RecordCount > 0 Then
-                Funcionou_SQL = False
+                X_Sem_Identity = False
             End If
 
-            eTabela.Close()
-            eTabela = Nothing
+            Rst_Tabela.Close()
+            Rst_Tabela = Nothing
         End With
 
-        Return Funcionou_SQL
+        Return X_Sem_Identity
 
     End Function
 
