@@ -26,7 +26,7 @@ Module Update_FK
                 ' Key definitions are read from the remote database. Existence checks and creation
                 ' go to Conexao_Local.
                 .ActiveConnection = pUpdate_Opcoes.Conexao_Remota
-                .CursorLocation = 3
+                .CursorLocation = ADODB.CursorLocationEnum.adUseClient
             End With
 
             For i As Integer = 0 To vetor_Tabela.Count - 1
@@ -38,7 +38,7 @@ Module Update_FK
                 frm_principal.st_Status.Text = "Aguarde ... Buscando Chaves [FKs]  - " & vetor_Tabela(i)
                 Application.DoEvents()
 
-                If qrData_FK.State = 1 Then qrData_FK.Close()
+                If qrData_FK.State = ADODB.ObjectStateEnum.adStateOpen Then qrData_FK.Close()
                 ' The query returns one row per key column, pairing child and parent columns by
                 ' ORDINAL_POSITION. A key over two columns therefore returns two rows with the
                 ' same FK_NOME. Each row also carries the key's whole column lists, in order, so
@@ -103,7 +103,7 @@ Module Update_FK
 
             Next
 
-            If qrData_FK.State = 1 Then qrData_FK.Close()
+            If qrData_FK.State = ADODB.ObjectStateEnum.adStateOpen Then qrData_FK.Close()
             qrData_FK = Nothing
 
             ' Collected SQL errors are appended to ds_Erros once, after all tables.

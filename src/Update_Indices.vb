@@ -23,7 +23,7 @@ Module Update_Indices
                 ' Index definitions are read from the remote database. Existence checks and
                 ' creation go to Conexao_Local.
                 .ActiveConnection = pUpdate_Opcoes.Conexao_Remota
-                .CursorLocation = 3
+                .CursorLocation = ADODB.CursorLocationEnum.adUseClient
             End With
 
             For j As Integer = 0 To vetor_Tabela.Count - 1
@@ -39,7 +39,7 @@ Module Update_Indices
                     frm_principal.st_Status.Text = "Aguarde ... Buscando Indíces  - " & vetor_Tabela(j)
                     Application.DoEvents()
 
-                    If qrData_Indice.State = 1 Then qrData_Indice.Close()
+                    If qrData_Indice.State = ADODB.ObjectStateEnum.adStateOpen Then qrData_Indice.Close()
                     ' This returns the table's nonclustered indexes except primary keys; indexes
                     ' behind unique constraints are included. FOR XML PATH('') joins the key
                     ' columns with their direction as "a] ASC, b] DESC, " and the included ones as
@@ -168,7 +168,7 @@ Module Update_Indices
 
             Next
 
-            If qrData_Indice.State = 1 Then qrData_Indice.Close()
+            If qrData_Indice.State = ADODB.ObjectStateEnum.adStateOpen Then qrData_Indice.Close()
             qrData_Indice = Nothing
 
             ' Collected SQL errors are appended to ds_Erros once, after all tables.

@@ -43,8 +43,7 @@ Module Update_PK
                     Application.DoEvents()
 
                     ' The same recordset is reopened for every table, so it must be closed first.
-                    ' A State of 1 means open.
-                    If .State = 1 Then
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then
                         .Close()
                     End If
 
@@ -111,7 +110,7 @@ Module Update_PK
 
                 Next
 
-                If .State = 1 Then .Close()
+                If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
                 rs = Nothing
                 Variaveis.Ds_Erros &= Str_Erros & vbCrLf
 

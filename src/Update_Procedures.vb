@@ -36,7 +36,7 @@ Module Update_Procedures
                     frm_Principal.st_Status.Text = "Aguarde... Atualizando Procedure " & Vetor_Procedure(v_Cont) & "."
                     Application.DoEvents()
 
-                    If mRecordset.State = 1 Then mRecordset.Close()
+                    If mRecordset.State = ADODB.ObjectStateEnum.adStateOpen Then mRecordset.Close()
                     ' This always returns exactly one row, so the RecordCount check always passes.
                     ' When the procedure is not found the value is NULL, the conversion below
                     ' throws, and only that procedure is logged as failed.
@@ -74,7 +74,7 @@ Module Update_Procedures
                 End Try
             Next
 
-            If mRecordset.State = 1 Then mRecordset.Close()
+            If mRecordset.State = ADODB.ObjectStateEnum.adStateOpen Then mRecordset.Close()
             mRecordset = Nothing
 
             frm_Principal.st_Status.Text = "Aguarde... Atualizando Status de Novidades."

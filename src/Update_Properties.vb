@@ -36,7 +36,7 @@ Module Update_Properties
                         frm_Principal.st_Status.Text = "Aguarde ... Buscando Properties  - " & Variaveis.Vetor_Tabela(Nr_Pos)
                         Application.DoEvents()
 
-                        If .State = 1 Then
+                        If .State = ADODB.ObjectStateEnum.adStateOpen Then
                             .Close()
                         End If
 
@@ -96,7 +96,7 @@ Module Update_Properties
 
                 Next
 
-                If .State = 1 Then .Close()
+                If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
                 rs = Nothing
 
                 ' A line break is appended even when no errors occurred.

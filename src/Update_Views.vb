@@ -49,7 +49,7 @@ Module Update_Views
 
                     ' The recordset is reused for every view and must be closed before the next
                     ' Open.
-                    If vRs.State = 1 Then vRs.Close()
+                    If vRs.State = ADODB.ObjectStateEnum.adStateOpen Then vRs.Close()
 
                     vSql = "SELECT OBJ.NAME, TRG.DEFINITION " &
                            "FROM SYS.SQL_MODULES TRG, " &
@@ -108,7 +108,7 @@ Module Update_Views
 
             Next
 
-            If vRs.State = 1 Then vRs.Close()
+            If vRs.State = ADODB.ObjectStateEnum.adStateOpen Then vRs.Close()
             vRs = Nothing
 
             Ds_Erros = Ds_Erros & vTrataErro & vbCrLf
@@ -256,7 +256,7 @@ Module Update_Views
                     .CursorLocation = ADODB.CursorLocationEnum.adUseClient
                 End With
 
-                If vRs.State = 1 Then vRs.Close()
+                If vRs.State = ADODB.ObjectStateEnum.adStateOpen Then vRs.Close()
 
                 ' When full-text search is not installed on the remote server, the whole index
                 ' step is skipped without recording an error.
@@ -284,7 +284,7 @@ Module Update_Views
                                 frm_Principal.st_Status.Text = "Aguarde... Buscando Indíces Views."
                                 Application.DoEvents()
 
-                                If vRs.State = 1 Then vRs.Close()
+                                If vRs.State = ADODB.ObjectStateEnum.adStateOpen Then vRs.Close()
 
                                 ' Lists the view's non-primary-key clustered indexes on the remote
                                 ' database, with key and included columns joined by FOR XML
@@ -409,7 +409,7 @@ Module Update_Views
 
                                             Try
 
-                                                If .State = 1 Then .Close()
+                                                If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
 
                                                 ' The full-text index is rebuilt only when the
                                                 ' remote database has a catalog named "FTX_" plus
@@ -455,7 +455,7 @@ Module Update_Views
                                                                                      "CREATE FULLTEXT CATALOG [" & vNome & "] WITH ACCENT_SENSITIVITY = OFF" _
                                                                                      )
 
-                                                        If vRs_Indice.State = 1 Then vRs_Indice.Close()
+                                                        If vRs_Indice.State = ADODB.ObjectStateEnum.adStateOpen Then vRs_Indice.Close()
 
                                                         ' Lists the view's full-text index columns on the
                                                         ' remote database. If there are none, the catalog is
@@ -530,11 +530,11 @@ Module Update_Views
 
                 End If
 
-                If vRs.State = 1 Then vRs.Close()
+                If vRs.State = ADODB.ObjectStateEnum.adStateOpen Then vRs.Close()
 
                 vRs = Nothing
 
-                If vRs_Indice.State = 1 Then vRs_Indice.Close()
+                If vRs_Indice.State = ADODB.ObjectStateEnum.adStateOpen Then vRs_Indice.Close()
 
                 vRs_Indice = Nothing
 

@@ -35,9 +35,9 @@ Module Update_Tabelas
 
             With rsTABELA
                 .ActiveConnection = pUpdate_Opcoes.Conexao_Remota
-                ' 3 is adUseClient. A client-side cursor makes RecordCount return the real row
+                ' A client-side cursor makes RecordCount return the real row
                 ' count; a server cursor can report -1, which would fail the > 0 checks below.
-                .CursorLocation = 3
+                .CursorLocation = ADODB.CursorLocationEnum.adUseClient
             End With
 
             For w_tabela As Integer = 0 To Vetor_Tabela.Count - 1
@@ -45,7 +45,7 @@ Module Update_Tabelas
                 ' For example, with 3 tables the second gives CInt(2 / 3 * 100) = 67.
                 frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Cells("Percentual_DB").Value = CInt((w_tabela + 1) / Vetor_Tabela.Count * 100)
 
-                If rsTABELA.State = 1 Then rsTABELA.Close()
+                If rsTABELA.State = ADODB.ObjectStateEnum.adStateOpen Then rsTABELA.Close()
 
                 ' The table name is matched without its schema. Only the first identity column
                 ' returned is used.
@@ -65,7 +65,7 @@ Module Update_Tabelas
                 frm_Principal.st_Status.Text = "Aguarde ... Buscando Estrutura da Tabela - " & Vetor_Tabela(w_tabela)
                 System.Windows.Forms.Application.DoEvents()
 
-                If rsTABELA.State = 1 Then rsTABELA.Close()
+                If rsTABELA.State = ADODB.ObjectStateEnum.adStateOpen Then rsTABELA.Close()
 
                 ds_sql = "SELECT COLUMN_NAME, DATA_TYPE, CASE WHEN IS_NULLABLE = 'NO' THEN 'NOT NULL' ELSE 'NULL' END AS IS_NULLABLE, CHARACTER_MAXIMUM_LENGTH, NUMERIC_PRECISION, NUMERIC_SCALE, COLUMN_DEFAULT " &
                     "FROM INFORMATION_SCHEMA.COLUMNS " &
@@ -212,7 +212,7 @@ Module Update_Tabelas
 
             Next
 
-            If rsTABELA.State = 1 Then rsTABELA.Close()
+            If rsTABELA.State = ADODB.ObjectStateEnum.adStateOpen Then rsTABELA.Close()
             rsTABELA = Nothing
 
             ' ds_erro is appended even when it is empty, which adds a blank line to Ds_Erros.
