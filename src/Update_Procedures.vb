@@ -22,9 +22,8 @@ Module Update_Procedures
             Application.DoEvents()
             Cursor.Current = Cursors.WaitCursor
 
-            Dim v_Objeto As New ADODB.Recordset
             Dim mSql As String = ""
-            Dim mRecordset As ADODB.Recordset = v_Objeto
+            Dim mRecordset As New ADODB.Recordset
             mRecordset.ActiveConnection = pUpdate_Opcoes.Conexao_Remota
             mRecordset.CursorLocation = CursorLocationEnum.adUseClient
 

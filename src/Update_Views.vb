@@ -147,8 +147,6 @@ Module Update_Views
             Dim vScriptUpdate = ""
             Dim vArray() As String
 
-            Dim vContador As Long = 0
-
             '---------------------------------------------------------------------------------------
             '---------------------------------------------------------------------------------------
 
@@ -211,7 +209,6 @@ Module Update_Views
                         ' the Execute below fails.
                         If vArray(0).IndexOf("FULL_TEXT") >= 0 Then
                             Vetor_View_Full_Text.Add(vArray(0))
-                            vContador = vContador + 1
                         End If
 
                         While vScriptUpdate.Chars(0) = vbCr Or vScriptUpdate.Chars(0) = vbLf

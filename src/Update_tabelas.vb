@@ -11,7 +11,6 @@ Module Update_Tabelas
 
         Try
 
-            Dim ds_script As String = ""
             Dim ds_coluna As String = ""
             Dim ds_default As String = ""
             Dim ds_tipo_dados As String = ""
