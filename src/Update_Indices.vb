@@ -77,7 +77,7 @@ Module Update_Indices
 
                     If qrData_Indice.RecordCount > 0 Then
 
-                        Dim lin As Long = 0
+                        Dim qt_Indice As Long = 0
                         Dim sql_aux As String = ""
                         Dim ls_Indice As String = ""
 
@@ -91,7 +91,7 @@ Module Update_Indices
                                 Application.DoEvents()
                                 ' Existence is checked by index name on this table only, through
                                 ' OBJECT_ID. The result decides DROP_EXISTING below.
-                                lin = Busca_Count("SYS.INDEXES", "SYS.INDEXES.NAME = '" & Replace(ls_Indice, "'", "''") & "' AND OBJECT_ID('" & Replace(vetor_Tabela(j), "'", "''") & "') = OBJECT_ID", pUpdate_Opcoes.Conexao_Local)
+                                qt_Indice = Busca_Count("SYS.INDEXES", "SYS.INDEXES.NAME = '" & Replace(ls_Indice, "'", "''") & "' AND OBJECT_ID('" & Replace(vetor_Tabela(j), "'", "''") & "') = OBJECT_ID", pUpdate_Opcoes.Conexao_Local)
 
                                 Dim indexed As String = qrData_Indice.Fields("INDEXED").Value
                                 ' "a] ASC, b] DESC" splits into "a] ASC" and " b] DESC". These are
@@ -135,7 +135,7 @@ Module Update_Indices
                                 ' When the name already exists on this table, DROP_EXISTING
                                 ' rebuilds the index with the remote definition in one statement.
                                 ' Without it the CREATE fails on the duplicate name.
-                                If lin > 0 Then
+                                If qt_Indice > 0 Then
                                     sql_aux += " WITH DROP_EXISTING"
                                 End If
 

@@ -3,9 +3,9 @@ Imports System.Reflection
 Module Update_Triggers
     Public Sub Atualiza_Triggers(ByVal pUpdate_Opcoes As Update_Opcoes)
 
-        Dim ds As String = ""
+        Dim vErros As String = ""
         Dim vSql As String
-        Dim vTabelas As ADODB.Recordset
+        Dim vTriggers As ADODB.Recordset
 
         Try
 
@@ -23,10 +23,10 @@ Module Update_Triggers
             Application.DoEvents()
             Cursor.Current = Cursors.WaitCursor
 
-            vTabelas = New ADODB.Recordset
+            vTriggers = New ADODB.Recordset
             vSql = ""
 
-            With vTabelas
+            With vTriggers
                 .ActiveConnection = pUpdate_Opcoes.Conexao_Remota
                 ' A client cursor makes RecordCount an actual count rather than -1, which the
                 ' RecordCount > 0 checks depend on.
@@ -55,7 +55,7 @@ Module Update_Triggers
 
                         Dim vTotal_Trigger As Long = 0
 
-                        If vTabelas.RecordCount > 0 Then
+                        If vTriggers.RecordCount > 0 Then
                             frm_Principal.st_Status.Text = "Aguarde... Verificando se Gatilho Existe."
 
                             Application.DoEvents()
@@ -90,7 +90,7 @@ Module Update_Triggers
                         End If
 
                     Catch ex As Exception
-                        ds += "MÉTODO TRIGGER: " & MethodBase.GetCurrentMethod().Name & vbNewLine & ex.Message & vbNewLine
+                        vErros += "MÉTODO TRIGGER: " & MethodBase.GetCurrentMethod().Name & vbNewLine & ex.Message & vbNewLine
                     End Try
 
                 Next
@@ -100,7 +100,7 @@ Module Update_Triggers
 
                     Application.DoEvents()
 
-                    If vTabelas.State = ADODB.ObjectStateEnum.adStateOpen Then
+                    If vTriggers.State = ADODB.ObjectStateEnum.adStateOpen Then
                         .Close()
                     End If
 
@@ -111,7 +111,7 @@ Module Update_Triggers
                     .Open(vSql, CursorType:=ADODB.CursorTypeEnum.adOpenDynamic, LockType:=ADODB.LockTypeEnum.adLockReadOnly)
                     vSql = String.Empty
 
-                    If vTabelas.RecordCount > 0 Then
+                    If vTriggers.RecordCount > 0 Then
                         While Not .EOF
                             vTrigger_Nome = CStr(.Fields("NOME_TRIGGER").Value)
                             frm_Principal.st_Status.Text = "Aguarde... Verificando se Gatilho Existe."
@@ -125,7 +125,7 @@ Module Update_Triggers
                                 Application.DoEvents()
                                 ' The table name comes from the remote row but is run on the local
                                 ' connection, so the local table must have the same name.
-                                pUpdate_Opcoes.Conexao_Local.Execute("ALTER TABLE " & vTabelas.Fields("NAME").Value & " ENABLE TRIGGER " & vTrigger_Nome)
+                                pUpdate_Opcoes.Conexao_Local.Execute("ALTER TABLE " & vTriggers.Fields("NAME").Value & " ENABLE TRIGGER " & vTrigger_Nome)
                                 frm_Principal.st_Status.Text = "Aguarde... Atualizando Gatilho."
                                 Application.DoEvents()
                                 ' Picks the eight-character skip by trigger name here, but by
@@ -141,15 +141,15 @@ Module Update_Triggers
                         End While
                     End If
                 Catch ex As Exception
-                    ' Goes straight to Ds_Erros, while per-table errors wait in ds until the end.
+                    ' Goes straight to Ds_Erros, while per-table errors wait in vErros until the end.
                     ' In the report, they therefore appear after errors from this phase.
                     Ds_Erros += "MÉTODO HABILITAR TRIGGER: " & MethodBase.GetCurrentMethod().Name & vbNewLine & ex.Message & vbNewLine
                 End Try
                 If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
-                vTabelas = Nothing
+                vTriggers = Nothing
             End With
 
-            Ds_Erros += ds & vbNewLine
+            Ds_Erros += vErros & vbNewLine
 
             frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).DefaultCellStyle.BackColor = Cor_Concluido
             frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Cells("Descricao_DB").Value = "OK. Gatilhos - " & pUpdate_Opcoes.Banco.ToString & "."
@@ -159,8 +159,8 @@ Module Update_Triggers
             frm_Principal.st_Status.Text = "Pronto."
 
         Catch ex As Exception
-            ' ds is added here too, so per-table errors collected before the failure are kept.
-            Ds_Erros += "MÉTODO: " & MethodBase.GetCurrentMethod().Name & vbNewLine & ex.Message & vbNewLine & ds
+            ' vErros is added here too, so per-table errors collected before the failure are kept.
+            Ds_Erros += "MÉTODO: " & MethodBase.GetCurrentMethod().Name & vbNewLine & ex.Message & vbNewLine & vErros
 
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodBase.GetCurrentMethod().Name, False)
         End Try
