@@ -6,11 +6,11 @@ Module Update_Indices
         Try
 
             ' Each step owns the next grid row.
-            nr_posicao_atual_db += 1
-            frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).Selected = False
-            frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).DefaultCellStyle.BackColor = cor_Download
-            frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).Cells("Descricao_DB").Value = "Aguarde... Atualizando Indices - " & pUpdate_Opcoes.Banco.ToString & "."
-            frm_principal.st_Status.Text = "Aguarde... Atualizando Indices - " & pUpdate_Opcoes.Banco.ToString & "."
+            Nr_Posicao_Atual_DB += 1
+            frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Selected = False
+            frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).DefaultCellStyle.BackColor = Cor_Download
+            frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Cells("Descricao_DB").Value = "Aguarde... Atualizando Indices - " & pUpdate_Opcoes.Banco.ToString & "."
+            frm_Principal.st_Status.Text = "Aguarde... Atualizando Indices - " & pUpdate_Opcoes.Banco.ToString & "."
             Application.DoEvents()
 
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -26,17 +26,17 @@ Module Update_Indices
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClient
             End With
 
-            For j As Integer = 0 To vetor_Tabela.Count - 1
+            For j As Integer = 0 To Vetor_Tabela.Count - 1
 
                 ' Using (j + 1) makes the last table read 100. With 4 tables it shows 25, 50, 75,
                 ' 100.
-                frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).Cells("Percentual_DB").Value = CInt(((j + 1) / vetor_Tabela.Count) * 100)
+                frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Cells("Percentual_DB").Value = CInt(((j + 1) / Vetor_Tabela.Count) * 100)
 
                 ' Each table has its own Try. A failure while reading or building one table's
                 ' indexes is logged, and the loop continues with the next table.
                 Try
 
-                    frm_principal.st_Status.Text = "Aguarde ... Buscando Indíces  - " & vetor_Tabela(j)
+                    frm_Principal.st_Status.Text = "Aguarde ... Buscando Indíces  - " & Vetor_Tabela(j)
                     Application.DoEvents()
 
                     If qrData_Indice.State = ADODB.ObjectStateEnum.adStateOpen Then qrData_Indice.Close()
@@ -70,7 +70,7 @@ Module Update_Indices
                          "FOR XML PATH('') " & vbCrLf &
                      ") AS [INCLUDED] " & vbCrLf &
                      ") AS COLUNA  " & vbCrLf &
-                     "WHERE TABELA.NAME = '" & Replace(vetor_Tabela(j), "'", "''") & "' AND INDICE.[IS_PRIMARY_KEY] = 0 AND INDICE.[TYPE_DESC] = 'NONCLUSTERED' ORDER BY [SCHEMA], [TABLE]"
+                     "WHERE TABELA.NAME = '" & Replace(Vetor_Tabela(j), "'", "''") & "' AND INDICE.[IS_PRIMARY_KEY] = 0 AND INDICE.[TYPE_DESC] = 'NONCLUSTERED' ORDER BY [SCHEMA], [TABLE]"
                     qrData_Indice.Open(ds_SQL_Indice, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
 
                     ds_SQL_Indice = String.Empty
@@ -87,11 +87,11 @@ Module Update_Indices
 
                                 ls_Indice = .Fields("INDEX").Value
 
-                                frm_principal.st_Status.Text = "Aguarde... Verificando se Indíce [" & ls_Indice & "] Existe."
+                                frm_Principal.st_Status.Text = "Aguarde... Verificando se Indíce [" & ls_Indice & "] Existe."
                                 Application.DoEvents()
                                 ' Existence is checked by index name on this table only, through
                                 ' OBJECT_ID. The result decides DROP_EXISTING below.
-                                qt_Indice = Busca_Count("SYS.INDEXES", "SYS.INDEXES.NAME = '" & Replace(ls_Indice, "'", "''") & "' AND OBJECT_ID('" & Replace(vetor_Tabela(j), "'", "''") & "') = OBJECT_ID", pUpdate_Opcoes.Conexao_Local)
+                                qt_Indice = Busca_Count("SYS.INDEXES", "SYS.INDEXES.NAME = '" & Replace(ls_Indice, "'", "''") & "' AND OBJECT_ID('" & Replace(Vetor_Tabela(j), "'", "''") & "') = OBJECT_ID", pUpdate_Opcoes.Conexao_Local)
 
                                 Dim indexed As String = qrData_Indice.Fields("INDEXED").Value
                                 ' "a] ASC, b] DESC" splits into "a] ASC" and " b] DESC". These are
@@ -109,12 +109,12 @@ Module Update_Indices
                                     indexed = "[" & qrData_Indice.Fields("INDEXED").Value & " "
                                 End If
 
-                                frm_principal.st_Status.Text = "Aguarde... Criando Indíces [" & ls_Indice & "]."
+                                frm_Principal.st_Status.Text = "Aguarde... Criando Indíces [" & ls_Indice & "]."
                                 Application.DoEvents()
                                 If .Fields("IS_UNIQUE").Value = True Then
-                                    sql_aux = "CREATE UNIQUE NONCLUSTERED INDEX [" & ls_Indice & "] ON [DBO].[" & vetor_Tabela(j) & "] "
+                                    sql_aux = "CREATE UNIQUE NONCLUSTERED INDEX [" & ls_Indice & "] ON [DBO].[" & Vetor_Tabela(j) & "] "
                                 Else
-                                    sql_aux = "CREATE NONCLUSTERED INDEX [" & ls_Indice & "] ON [DBO].[" & vetor_Tabela(j) & "] "
+                                    sql_aux = "CREATE NONCLUSTERED INDEX [" & ls_Indice & "] ON [DBO].[" & Vetor_Tabela(j) & "] "
                                 End If
                                 sql_aux = sql_aux & "( "
                                 sql_aux = sql_aux & indexed
@@ -171,18 +171,18 @@ Module Update_Indices
             If qrData_Indice.State = ADODB.ObjectStateEnum.adStateOpen Then qrData_Indice.Close()
             qrData_Indice = Nothing
 
-            ' Collected SQL errors are appended to ds_Erros once, after all tables.
-            ds_Erros += ls_retorno_sql_aux & vbCrLf
+            ' Collected SQL errors are appended to Ds_Erros once, after all tables.
+            Ds_Erros += ls_retorno_sql_aux & vbCrLf
 
-            frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).DefaultCellStyle.BackColor = cor_Concluido
-            frm_principal.dgv_Banco_Dados.Rows(nr_posicao_atual_db).Cells("Descricao_DB").Value = "OK. Indices - " & pUpdate_Opcoes.Banco.ToString & "."
+            frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).DefaultCellStyle.BackColor = Cor_Concluido
+            frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Cells("Descricao_DB").Value = "OK. Indices - " & pUpdate_Opcoes.Banco.ToString & "."
             System.Windows.Forms.Cursor.Current = Cursors.Default
-            frm_principal.st_Status.Text = "Pronto."
+            frm_Principal.st_Status.Text = "Pronto."
 
         Catch ex As Exception
             ' The partial log is kept here so that statements which failed before the fatal error
-            ' still reach ds_Erros.
-            ds_Erros += "MÉTODO: " & System.Reflection.MethodBase.GetCurrentMethod().Name & vbCrLf _
+            ' still reach Ds_Erros.
+            Ds_Erros += "MÉTODO: " & System.Reflection.MethodBase.GetCurrentMethod().Name & vbCrLf _
             & ex.Message & vbCrLf & ls_retorno_sql_aux
             Call Trata_Erros(ex.Message & vbCrLf _
                & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, False)
