@@ -51,7 +51,7 @@ Module Update_Procedures
                         Rotina = Replace(mRecordset.Fields("ROUTINE_DEFINITION").Value, "--WITH ENCRYPTION", "WITH ENCRYPTION")
                         ' Only CR and LF are stripped, so that the text begins with CREATE. An
                         ' empty definition throws here and is caught for this procedure.
-                        While Rotina(0) = Chr(13) Or Rotina(0) = Chr(10)
+                        While Rotina(0) = ControlChars.Cr Or Rotina(0) = ControlChars.Lf
                             Rotina = Rotina.Substring(1, Rotina.Length - 1)
                         End While
                         ' Blanks and comments before CREATE are dropped too, so the Mid below cuts
