@@ -58,15 +58,14 @@ Module Conexao
 
             Variaveis.CnServidor = "Provider=SQLOLEDB.1;Password = " + Variaveis.Senha_DB + ";Persist Security Info = True; User ID = " + Variaveis.User_DB + " ;Initial Catalog = " + Variaveis.CnDatabase + "; Data Source = " + Variaveis.Endereco_Conexao
 
-            ' State 1 is adStateOpen. ADO does not accept a new ConnectionString on an open
+            ' ADO does not accept a new ConnectionString on an open
             ' connection, so it is closed first.
-            If Variaveis.CnBanco.State = 1 Then Variaveis.CnBanco.Close()
+            If Variaveis.CnBanco.State = ADODB.ObjectStateEnum.adStateOpen Then Variaveis.CnBanco.Close()
 
             Variaveis.CnBanco.ConnectionTimeout = 120
-            ' CommandTimeout 0 means commands never time out. CursorLocation 2 selects server-side
-            ' cursors.
+            ' CommandTimeout 0 means commands never time out.
             Variaveis.CnBanco.CommandTimeout = 0
-            Variaveis.CnBanco.CursorLocation = 2
+            Variaveis.CnBanco.CursorLocation = ADODB.CursorLocationEnum.adUseServer
             Variaveis.CnBanco.ConnectionString = Variaveis.CnServidor
             Variaveis.CnBanco.Open()
 
@@ -141,12 +140,12 @@ Module Conexao
 
             ' This assumes the field already holds a connection object. The old connection is
             ' closed before a new one replaces it.
-            If Variaveis.CnBanco_Arquivos_BD.State = 1 Then Variaveis.CnBanco_Arquivos_BD.Close()
+            If Variaveis.CnBanco_Arquivos_BD.State = ADODB.ObjectStateEnum.adStateOpen Then Variaveis.CnBanco_Arquivos_BD.Close()
             Variaveis.CnBanco_Arquivos_BD = New ADODB.Connection()
 
             Variaveis.CnBanco_Arquivos_BD.ConnectionTimeout = 120
             Variaveis.CnBanco_Arquivos_BD.CommandTimeout = 0
-            Variaveis.CnBanco_Arquivos_BD.CursorLocation = 2
+            Variaveis.CnBanco_Arquivos_BD.CursorLocation = ADODB.CursorLocationEnum.adUseServer
             Variaveis.CnBanco_Arquivos_BD.ConnectionString = Variaveis.CnServidor
             Variaveis.CnBanco_Arquivos_BD.Open()
 
@@ -193,12 +192,12 @@ Module Conexao
 
             Variaveis.CnServidor = "Provider=SQLOLEDB.1;Password = " + Variaveis.Senha_DB + ";Persist Security Info = True; User ID = " + Variaveis.User_DB + " ;Initial Catalog = " + Ds_Database + "; Data Source = " + Variaveis.Endereco_Conexao
 
-            If Variaveis.CnBanco_Log.State = 1 Then Variaveis.CnBanco_Log.Close()
+            If Variaveis.CnBanco_Log.State = ADODB.ObjectStateEnum.adStateOpen Then Variaveis.CnBanco_Log.Close()
             Variaveis.CnBanco_Log = New ADODB.Connection()
 
             Variaveis.CnBanco_Log.ConnectionTimeout = 120
             Variaveis.CnBanco_Log.CommandTimeout = 0
-            Variaveis.CnBanco_Log.CursorLocation = 2
+            Variaveis.CnBanco_Log.CursorLocation = ADODB.CursorLocationEnum.adUseServer
             Variaveis.CnBanco_Log.ConnectionString = Variaveis.CnServidor
             Variaveis.CnBanco_Log.Open()
 
@@ -245,12 +244,12 @@ Module Conexao
 
             Variaveis.CnServidor = "Provider=SQLOLEDB.1;Password = " + Variaveis.Senha_DB + ";Persist Security Info = True; User ID = " + Variaveis.User_DB + " ;Initial Catalog = " + Ds_Database + "; Data Source = " + Variaveis.Endereco_Conexao
 
-            If Variaveis.CnBanco_CRM.State = 1 Then Variaveis.CnBanco_CRM.Close()
+            If Variaveis.CnBanco_CRM.State = ADODB.ObjectStateEnum.adStateOpen Then Variaveis.CnBanco_CRM.Close()
             Variaveis.CnBanco_CRM = New ADODB.Connection()
 
             Variaveis.CnBanco_CRM.ConnectionTimeout = 120
             Variaveis.CnBanco_CRM.CommandTimeout = 0
-            Variaveis.CnBanco_CRM.CursorLocation = 2
+            Variaveis.CnBanco_CRM.CursorLocation = ADODB.CursorLocationEnum.adUseServer
             Variaveis.CnBanco_CRM.ConnectionString = Variaveis.CnServidor
             Variaveis.CnBanco_CRM.Open()
 
@@ -286,13 +285,12 @@ Module Conexao
             frm_Principal.st_Status.Text = "Aguarde... Abrindo Conexão Servidor Remoto."
             Application.DoEvents()
 
-            If Variaveis.CnBanco_Limpa.State = 1 Then Variaveis.CnBanco_Limpa.Close()
+            If Variaveis.CnBanco_Limpa.State = ADODB.ObjectStateEnum.adStateOpen Then Variaveis.CnBanco_Limpa.Close()
 
             Variaveis.CnBanco_Limpa.ConnectionTimeout = 120
-            ' Unlike the local connections, commands here stop after 120 seconds. Cursor location
-            ' 3 means results are buffered on the client.
+            ' Unlike the local connections, commands here stop after 120 seconds.
             Variaveis.CnBanco_Limpa.CommandTimeout = 120
-            Variaveis.CnBanco_Limpa.CursorLocation = 3 'aLocClientUse
+            Variaveis.CnBanco_Limpa.CursorLocation = ADODB.CursorLocationEnum.adUseClient
             Variaveis.CnBanco_Limpa.ConnectionString = Ds_Conexao
             Variaveis.CnBanco_Limpa.Open()
 
@@ -326,11 +324,11 @@ Module Conexao
             frm_Principal.st_Status.Text = "Aguarde... Abrindo Conexão Servidor Remoto - CRM."
             Application.DoEvents()
 
-            If Variaveis.CnBanco_Limpa_CRM.State = 1 Then Variaveis.CnBanco_Limpa_CRM.Close()
+            If Variaveis.CnBanco_Limpa_CRM.State = ADODB.ObjectStateEnum.adStateOpen Then Variaveis.CnBanco_Limpa_CRM.Close()
 
             Variaveis.CnBanco_Limpa_CRM.ConnectionTimeout = 120
             Variaveis.CnBanco_Limpa_CRM.CommandTimeout = 120
-            Variaveis.CnBanco_Limpa_CRM.CursorLocation = 3 'aLocClientUse
+            Variaveis.CnBanco_Limpa_CRM.CursorLocation = ADODB.CursorLocationEnum.adUseClient
             Variaveis.CnBanco_Limpa_CRM.ConnectionString = Ds_Conexao
             Variaveis.CnBanco_Limpa_CRM.Open()
 
