@@ -39,13 +39,13 @@ Module Compara_Tabelas
                 If .RecordCount > 0 Then
                     Dim i As Long = 1
                     Dim NM_Tabela As String = ""
-                    Dim lngContaFor As Long = .RecordCount
+                    Dim Nr_Total_Tabelas As Long = .RecordCount
                     Dim Vetor_Aux_Tabela As New List(Of String)
                     Do While Not rs_Ajuste_Limpa.EOF
 
                         NM_Tabela = .Fields("NOME_TABELA").Value
 
-                        frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Cells("Percentual_DB").Value = CInt(i / lngContaFor * 100)
+                        frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Cells("Percentual_DB").Value = CInt(i / Nr_Total_Tabelas * 100)
 
                         frm_Principal.st_Status.Text = "Aguarde... Pesquisando [" & NM_Tabela & "]."
                         Application.DoEvents()
@@ -53,7 +53,7 @@ Module Compara_Tabelas
                         i += 1
 
                         With rs_Ajuste
-                            If .State = 1 Then .Close()
+                            If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
                             ds_comando = "SELECT " &
                                                 "SYS.TABLES.NAME AS NOME_TABELA, " &
                                                 "SUM(SYS.COLUMNS.COLUMN_ID + SYS.COLUMNS.SYSTEM_TYPE_ID + SYS.COLUMNS.USER_TYPE_ID + SYS.COLUMNS.MAX_LENGTH + SYS.COLUMNS.PRECISION + SYS.COLUMNS.SCALE) AS NR_DATA_TYPE, " &
@@ -122,7 +122,7 @@ Module Compara_Tabelas
                     Loop
 
                     If Vetor_Aux_Tabela.Count > 0 Then
-                        For i = 0 To CLng(Vetor_Aux_Tabela.Count - 1)
+                        For i = 0 To Vetor_Aux_Tabela.Count - 1
                             If Not Vetor_Tabela.Contains(Vetor_Aux_Tabela(i)) Then
                                 Vetor_Tabela.Add(Vetor_Aux_Tabela(i))
                             End If
@@ -132,9 +132,9 @@ Module Compara_Tabelas
                 End If
 
             End With
-            If rs_Ajuste_Limpa.State = 1 Then rs_Ajuste_Limpa.Close()
+            If rs_Ajuste_Limpa.State = ADODB.ObjectStateEnum.adStateOpen Then rs_Ajuste_Limpa.Close()
             rs_Ajuste_Limpa = Nothing
-            If rs_Ajuste.State = 1 Then rs_Ajuste.Close()
+            If rs_Ajuste.State = ADODB.ObjectStateEnum.adStateOpen Then rs_Ajuste.Close()
             rs_Ajuste = Nothing
 
             frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).DefaultCellStyle.BackColor = Cor_Concluido
@@ -142,8 +142,8 @@ Module Compara_Tabelas
             Cursor.Current = Cursors.Default
         Catch ex As Exception
             ' The recordsets and the wait cursor are released on failure too.
-            If rs_Ajuste_Limpa IsNot Nothing AndAlso rs_Ajuste_Limpa.State = 1 Then rs_Ajuste_Limpa.Close()
-            If rs_Ajuste IsNot Nothing AndAlso rs_Ajuste.State = 1 Then rs_Ajuste.Close()
+            If rs_Ajuste_Limpa IsNot Nothing AndAlso rs_Ajuste_Limpa.State = ADODB.ObjectStateEnum.adStateOpen Then rs_Ajuste_Limpa.Close()
+            If rs_Ajuste IsNot Nothing AndAlso rs_Ajuste.State = ADODB.ObjectStateEnum.adStateOpen Then rs_Ajuste.Close()
             Cursor.Current = Cursors.Default
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, True)
         End Try

@@ -45,7 +45,7 @@ Module Compara_Tabelas_Log
 
                     Dim Vetor_Aux_Tabela_Log As New List(Of String)
 
-                    Dim lngContaFor As Long = .RecordCount
+                    Dim Nr_Total_Tabelas As Long = .RecordCount
 
                     Vetor_Tabela_Log.Clear() : Vetor_View_Log.Clear()
 
@@ -56,7 +56,7 @@ Module Compara_Tabelas_Log
 
                         ds_tabela = .Fields("NOME_TABELA").Value
 
-                        frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Cells("Percentual_DB").Value = CInt(i / lngContaFor * 100)
+                        frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Cells("Percentual_DB").Value = CInt(i / Nr_Total_Tabelas * 100)
 
                         frm_Principal.st_Status.Text = "Aguarde... Pesquisando [" & ds_tabela & "] LOG."
                         Application.DoEvents()
@@ -64,7 +64,7 @@ Module Compara_Tabelas_Log
                         i += 1
 
                         With rs_Ajuste_Log
-                            If .State = 1 Then .Close()
+                            If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
                             ds_comando = "SELECT " &
                                                 "SYS.TABLES.NAME AS NOME_TABELA, " &
                                                 "SUM(SYS.COLUMNS.COLUMN_ID + SYS.COLUMNS.SYSTEM_TYPE_ID + SYS.COLUMNS.USER_TYPE_ID + SYS.COLUMNS.MAX_LENGTH + SYS.COLUMNS.PRECISION + SYS.COLUMNS.SCALE) AS NR_DATA_TYPE, " &
@@ -120,7 +120,7 @@ Module Compara_Tabelas_Log
 
                     If Vetor_Aux_Tabela_Log.Count > 0 Then
                         Vetor_Tabela_Log.Clear()
-                        For i = 0 To CLng(Vetor_Aux_Tabela_Log.Count - 1)
+                        For i = 0 To Vetor_Aux_Tabela_Log.Count - 1
                             Vetor_Tabela_Log.Add(Vetor_Aux_Tabela_Log(i))
                         Next
                     End If
@@ -128,10 +128,10 @@ Module Compara_Tabelas_Log
                 End If
 
             End With
-            If rs_Ajuste.State = 1 Then rs_Ajuste.Close()
+            If rs_Ajuste.State = ADODB.ObjectStateEnum.adStateOpen Then rs_Ajuste.Close()
             rs_Ajuste = Nothing
 
-            If rs_Ajuste_Log.State = 1 Then rs_Ajuste_Log.Close()
+            If rs_Ajuste_Log.State = ADODB.ObjectStateEnum.adStateOpen Then rs_Ajuste_Log.Close()
             rs_Ajuste_Log = Nothing
 
             Try
