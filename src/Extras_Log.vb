@@ -31,7 +31,7 @@ Module Extras_Log
             Cursor.Current = Cursors.WaitCursor
 
             Dim rsLocal As New ADODB.Recordset
-            Dim RsDb As String = ""
+            Dim Ds_Comando As String = ""
             Dim Ds_NomeColuna As String = ""
             Dim Ds_Default As String = ""
 
@@ -58,18 +58,18 @@ Module Extras_Log
                     frm_Principal.st_Status.Text = "Aguarde... Pesquisando Tabela Local [" & Vetor_Tabela_Log.Item(i) & "] LOG."
                 End If
 
-                ' State 1 means the recordset is open. Opening it again without closing would
+                ' Opening the recordset again without closing it would
                 ' raise an error.
-                If rsLocal.State = 1 Then rsLocal.Close()
+                If rsLocal.State = ADODB.ObjectStateEnum.adStateOpen Then rsLocal.Close()
 
                 ' IS_NULLABLE is turned into 'NOT NULL' or 'NULL' here so it can be appended
                 ' directly to the DDL.
-                RsDb = "SELECT COLUMN_NAME, DATA_TYPE, CASE WHEN IS_NULLABLE = 'NO' THEN 'NOT NULL' ELSE 'NULL' END AS IS_NULLABLE, " &
+                Ds_Comando = "SELECT COLUMN_NAME, DATA_TYPE, CASE WHEN IS_NULLABLE = 'NO' THEN 'NOT NULL' ELSE 'NULL' END AS IS_NULLABLE, " &
                 "CHARACTER_MAXIMUM_LENGTH, NUMERIC_PRECISION, NUMERIC_SCALE, COLUMN_DEFAULT FROM INFORMATION_SCHEMA.COLUMNS " &
                 "WHERE INFORMATION_SCHEMA.COLUMNS.TABLE_NAME='" & Vetor_Tabela_Log.Item(i) & "'"
 
-                rsLocal.Open(RsDb, , 2, 1)
-                RsDb = String.Empty
+                rsLocal.Open(Ds_Comando, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
+                Ds_Comando = String.Empty
 
                 Dim Nr_Existe_Tabela As Long = 0
 
@@ -201,16 +201,16 @@ Proxima:
                 frm_Principal.st_Status.Text = "Aguarde... Buscando Gatilhos - Log Exclusão."
                 Application.DoEvents()
 
-                If rsLocal.State = 1 Then
+                If rsLocal.State = ADODB.ObjectStateEnum.adStateOpen Then
                     rsLocal.Close()
                 End If
 
-                RsDb = "SELECT TABLE_NAME FROM INFORMATION_SCHEMA.TABLES " &
+                Ds_Comando = "SELECT TABLE_NAME FROM INFORMATION_SCHEMA.TABLES " &
                         "WHERE SUBSTRING(TABLE_NAME,1,4) = 'TBL_' AND TABLE_NAME <> 'TBL_LOG' " &
                         "ORDER BY TABLE_NAME"
 
-                rsLocal.Open(RsDb, , 2, 1)
-                RsDb = String.Empty
+                rsLocal.Open(Ds_Comando, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
+                Ds_Comando = String.Empty
 
                 If rsLocal.RecordCount > 0 Then
 
@@ -228,18 +228,18 @@ Proxima:
                             .CursorLocation = ADODB.CursorLocationEnum.adUseClient
                         End With
 
-                        If RsColuna.State = 1 Then
+                        If RsColuna.State = ADODB.ObjectStateEnum.adStateOpen Then
                             RsColuna.Close()
                         End If
 
-                        RsDb = "SELECT COLUMN_NAME AS nomeColuna FROM INFORMATION_SCHEMA.COLUMNS " &
+                        Ds_Comando = "SELECT COLUMN_NAME AS nomeColuna FROM INFORMATION_SCHEMA.COLUMNS " &
                                "WHERE SUBSTRING(TABLE_NAME,1,4) = 'TBL_' " &
                                "AND TABLE_NAME <> 'TBL_LOG' " &
                                "AND TABLE_NAME = '" & nomeTabela & "'"
 
 
-                        RsColuna.Open(RsDb, , 2, 1)
-                        RsDb = String.Empty
+                        RsColuna.Open(Ds_Comando, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
+                        Ds_Comando = String.Empty
 
                         If RsColuna.RecordCount > 0 Then
                             Do While RsColuna.EOF = False
@@ -387,7 +387,7 @@ Proxima:
                 Ds_Erro = Ds_Erro & "MÉTODO: " & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbCrLf & frm_Principal.st_Status.Text & vbCrLf & ex.Message & vbCrLf
             End Try
 
-            If rsLocal.State = 1 Then rsLocal.Close()
+            If rsLocal.State = ADODB.ObjectStateEnum.adStateOpen Then rsLocal.Close()
             rsLocal = Nothing
             ' Errors from this run are appended to the shared Ds_Erros_Database_Log with a
             ' trailing line break, even when Ds_Erro is empty.
