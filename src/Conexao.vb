@@ -46,9 +46,9 @@ Module Conexao
             If Not xnodoConfiguracao Is Nothing Then
                 ' Children are read by position: server, database, user, then the encrypted
                 ' password. Element names are ignored, so their order in the file must not change.
-                Variaveis.Endereco_Conexao = xnodoConfiguracao.ChildNodes.Item(0).InnerText.ToString
-                Variaveis.CnDatabase = xnodoConfiguracao.ChildNodes.Item(1).InnerText.ToString
-                Variaveis.User_DB = xnodoConfiguracao.ChildNodes.Item(2).InnerText.ToString
+                Variaveis.Endereco_Conexao = xnodoConfiguracao.ChildNodes.Item(0).InnerText
+                Variaveis.CnDatabase = xnodoConfiguracao.ChildNodes.Item(1).InnerText
+                Variaveis.User_DB = xnodoConfiguracao.ChildNodes.Item(2).InnerText
                 Variaveis.Senha_DB = nCriptografia.clsCrypto(xnodoConfiguracao.ChildNodes.Item(3).InnerText.ToString, False)
             End If
             frm_Principal.st_Status.Text = "Aguarde... Conectando Servidor."
@@ -127,9 +127,9 @@ Module Conexao
 
             xnodoConfiguracao = xDoc.SelectSingleNode("//conection_" & Ds_Conexao)
             If Not xnodoConfiguracao Is Nothing Then
-                Variaveis.Endereco_Conexao = xnodoConfiguracao.ChildNodes.Item(0).InnerText.ToString
-                Variaveis.CnDatabase = xnodoConfiguracao.ChildNodes.Item(1).InnerText.ToString
-                Variaveis.User_DB = xnodoConfiguracao.ChildNodes.Item(2).InnerText.ToString
+                Variaveis.Endereco_Conexao = xnodoConfiguracao.ChildNodes.Item(0).InnerText
+                Variaveis.CnDatabase = xnodoConfiguracao.ChildNodes.Item(1).InnerText
+                Variaveis.User_DB = xnodoConfiguracao.ChildNodes.Item(2).InnerText
                 Variaveis.Senha_DB = nCriptografia.clsCrypto(xnodoConfiguracao.ChildNodes.Item(3).InnerText.ToString, False)
             End If
             frm_Principal.st_Status.Text = "Conectando Servidor [Database BD Arquivos]."
@@ -181,9 +181,9 @@ Module Conexao
 
             xnodoConfiguracao = xDoc.SelectSingleNode("//conection_" & Ds_Conexao)
             If Not xnodoConfiguracao Is Nothing Then
-                Variaveis.Endereco_Conexao = xnodoConfiguracao.ChildNodes.Item(0).InnerText.ToString
-                Variaveis.CnDatabase = xnodoConfiguracao.ChildNodes.Item(1).InnerText.ToString
-                Variaveis.User_DB = xnodoConfiguracao.ChildNodes.Item(2).InnerText.ToString
+                Variaveis.Endereco_Conexao = xnodoConfiguracao.ChildNodes.Item(0).InnerText
+                Variaveis.CnDatabase = xnodoConfiguracao.ChildNodes.Item(1).InnerText
+                Variaveis.User_DB = xnodoConfiguracao.ChildNodes.Item(2).InnerText
                 Variaveis.Senha_DB = nCriptografia.clsCrypto(xnodoConfiguracao.ChildNodes.Item(3).InnerText.ToString, False)
             End If
             frm_Principal.st_Status.Text = "Conectando Servidor [Database Log]."
@@ -233,9 +233,9 @@ Module Conexao
 
             xnodoConfiguracao = xDoc.SelectSingleNode("//conection_" & Ds_Conexao)
             If Not xnodoConfiguracao Is Nothing Then
-                Variaveis.Endereco_Conexao = xnodoConfiguracao.ChildNodes.Item(0).InnerText.ToString
-                Variaveis.CnDatabase = xnodoConfiguracao.ChildNodes.Item(1).InnerText.ToString
-                Variaveis.User_DB = xnodoConfiguracao.ChildNodes.Item(2).InnerText.ToString
+                Variaveis.Endereco_Conexao = xnodoConfiguracao.ChildNodes.Item(0).InnerText
+                Variaveis.CnDatabase = xnodoConfiguracao.ChildNodes.Item(1).InnerText
+                Variaveis.User_DB = xnodoConfiguracao.ChildNodes.Item(2).InnerText
                 Variaveis.Senha_DB = nCriptografia.clsCrypto(xnodoConfiguracao.ChildNodes.Item(3).InnerText.ToString, False)
             End If
             frm_Principal.st_Status.Text = "Conectando Servidor [Database CRM]."
