@@ -196,7 +196,7 @@ Proxima:
             Try
 
                 Dim nomeTabela As String = ""
-                Dim nomeColuna As String = String.Empty
+                Dim nomesColunas As String = String.Empty
 
                 frm_Principal.st_Status.Text = "Aguarde... Buscando Gatilhos - Log Exclusão."
                 Application.DoEvents()
@@ -219,7 +219,7 @@ Proxima:
                     Do Until rsLocal.EOF
 
                         nomeTabela = rsLocal.Fields("TABLE_NAME").Value
-                        nomeColuna = String.Empty
+                        nomesColunas = String.Empty
 
                         Dim RsColuna As ADODB.Recordset = New ADODB.Recordset
 
@@ -245,9 +245,9 @@ Proxima:
                             Do While RsColuna.EOF = False
                                 ' The names are joined with commas. For example, A and B become
                                 ' "A, B".
-                                If Trim(nomeColuna) <> "" Then nomeColuna = nomeColuna + ", "
+                                If Trim(nomesColunas) <> "" Then nomesColunas = nomesColunas + ", "
 
-                                nomeColuna = nomeColuna + RsColuna.Fields("nomeColuna").Value
+                                nomesColunas = nomesColunas + RsColuna.Fields("nomeColuna").Value
 
                                 RsColuna.MoveNext()
                             Loop
@@ -256,7 +256,7 @@ Proxima:
                         RsColuna.Close()
                         RsColuna = Nothing
 
-                        If Trim(nomeColuna) <> "" Then
+                        If Trim(nomesColunas) <> "" Then
 
                             StSql = ""
                             StSql = "CREATE TRIGGER [dbo].[TRG_" + nomeTabela + "_LOG_EXCLUSAO] ON [dbo].[" & nomeTabela & "] " + vbCrLf
@@ -273,8 +273,8 @@ Proxima:
                             ' column order. If the INSERT raises an error, for example because a
                             ' column is missing from the history copy, the DELETE that fired the
                             ' trigger fails too.
-                            StSql = StSql + "INSERT INTO [" & Ds_Database_Log & "].[dbo].[" & nomeTabela & "] (" & nomeColuna & ") " + vbCrLf
-                            StSql = StSql + "SELECT " & nomeColuna & " FROM DELETED " + vbCrLf
+                            StSql = StSql + "INSERT INTO [" & Ds_Database_Log & "].[dbo].[" & nomeTabela & "] (" & nomesColunas & ") " + vbCrLf
+                            StSql = StSql + "SELECT " & nomesColunas & " FROM DELETED " + vbCrLf
                             StSql = StSql + "END " + vbCrLf
                             StSql = StSql + "END " + vbCrLf
                             StSql = StSql + "END"
