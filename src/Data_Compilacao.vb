@@ -10,16 +10,15 @@ Public Module Data_Compilacao
         End Using
 
         ' DOS header offset 60 holds where the PE header starts.
-        Dim i As Integer = System.BitConverter.ToInt32(buffer, 60)
+        Dim peHeaderOffset As Integer = System.BitConverter.ToInt32(buffer, 60)
         ' The link time sits 8 bytes into the PE header, in seconds since 1970 UTC.
-        Dim secondsSince1970 As Integer = System.BitConverter.ToInt32(buffer, i + 8)
+        Dim secondsSince1970 As Integer = System.BitConverter.ToInt32(buffer, peHeaderOffset + 8)
         Dim epoch As New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)
         Dim linkTimeUtc As DateTime = epoch.AddSeconds(secondsSince1970)
         ' With no target zone, the machine's local zone is used.
         Dim tz As TimeZoneInfo = If(target, TimeZoneInfo.Local)
-        Dim localTime As DateTime = TimeZoneInfo.ConvertTimeFromUtc(linkTimeUtc, tz)
 
-        Return localTime
+        Return TimeZoneInfo.ConvertTimeFromUtc(linkTimeUtc, tz)
     End Function
 
 End Module
