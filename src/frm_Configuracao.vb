@@ -10,9 +10,9 @@ Public Class frm_Configuracao
             Select Case Asc(e.KeyChar)
                 ' KeyPreview is on, so this runs before the focused control. Marking Enter handled
                 ' keeps it out of the text boxes, and Esc closes the form.
-                Case 13
+                Case Keys.Enter
                     e.Handled = True
-                Case 27
+                Case Keys.Escape
                     Me.Close()
             End Select
         Catch ex As Exception

@@ -7,9 +7,9 @@ Public Class frm_Proxy
         Try
 
             Select Case Asc(e.KeyChar)
-                Case 13 ' Enter
+                Case Keys.Enter
                     e.Handled = True
-                Case 27 ' Esc
+                Case Keys.Escape
                     Me.Close()
             End Select
         Catch Excecao As Exception
