@@ -37,14 +37,14 @@ Public Class frm_Configuracao
                 ' Fields are read by position, not by element name. Index 0 is url, 1 is dir, 2 is
                 ' the backup dir, 5 is url_rede, 6 is origemversao and 7 is the PDV flag.
                 ' Reordering elements in the file shifts every value.
-                txt_URL.Text = Parent.ChildNodes.Item(0).InnerText.ToString
-                txt_DirMivorio.Text = Parent.ChildNodes.Item(1).InnerText.ToString
-                txt_DirBackup_Mivorio.Text = Parent.ChildNodes.Item(2).InnerText.ToString
+                txt_URL.Text = Parent.ChildNodes.Item(0).InnerText
+                txt_DirMivorio.Text = Parent.ChildNodes.Item(1).InnerText
+                txt_DirBackup_Mivorio.Text = Parent.ChildNodes.Item(2).InnerText
                 ' Elements 5 to 7 are optional so shorter files still load; each one is guarded
                 ' and failures are ignored.
                 Try
                     If Parent.ChildNodes.Count >= 6 Then
-                        txt_URL_Rede_Local.Text = Parent.ChildNodes.Item(5).InnerText.ToString
+                        txt_URL_Rede_Local.Text = Parent.ChildNodes.Item(5).InnerText
                     End If
                 Catch ex As Exception
                 End Try
@@ -53,13 +53,13 @@ Public Class frm_Configuracao
                         ' SelectedIndex gets the stored text through implicit conversion. A
                         ' non-numeric or out-of-range value throws, the empty Catch swallows it,
                         ' and the combo keeps its previous selection.
-                        cmb_VersaoDownload.SelectedIndex = Parent.ChildNodes.Item(6).InnerText.ToString
+                        cmb_VersaoDownload.SelectedIndex = Parent.ChildNodes.Item(6).InnerText
                     End If
                 Catch ex As Exception
                 End Try
                 Try
                     If Parent.ChildNodes.Count >= 8 Then
-                        cmb_InstalacaoPDVStandaloneClient.SelectedIndex = Parent.ChildNodes.Item(7).InnerText.ToString
+                        cmb_InstalacaoPDVStandaloneClient.SelectedIndex = Parent.ChildNodes.Item(7).InnerText
                     End If
                 Catch ex As Exception
                 End Try
@@ -168,10 +168,8 @@ Public Class frm_Configuracao
     End Sub
 
     Private Sub txt_URL_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txt_URL.KeyPress
-        Dim TeclaPressionada As Char = e.KeyChar
-
         ' Only typed spaces are blocked; pasted text is not filtered by KeyPress.
-        If TeclaPressionada = " " Then
+        If e.KeyChar = " " Then
             e.Handled = True
         End If
 
@@ -251,9 +249,7 @@ Public Class frm_Configuracao
     End Sub
 
     Private Sub txt_URL_Rede_Local_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txt_URL_Rede_Local.KeyPress
-        Dim TeclaPressionada As Char = e.KeyChar
-
-        If TeclaPressionada = " " Then
+        If e.KeyChar = " " Then
             e.Handled = True
         End If
 
