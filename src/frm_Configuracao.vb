@@ -121,26 +121,26 @@ Public Class frm_Configuracao
                     ' origemversao (7), then the PDV flag (8), matching the positions Load
                     ' expects.
                     If Parent.ChildNodes.Count <= 5 Then
-                        Dim newAttr As XmlElement = xmlDoc.CreateElement("url_rede")
-                        newAttr.InnerText = TirarAcento(txt_URL_Rede_Local.Text)
-                        Parent.AppendChild(newAttr)
+                        Dim newElement As XmlElement = xmlDoc.CreateElement("url_rede")
+                        newElement.InnerText = TirarAcento(txt_URL_Rede_Local.Text)
+                        Parent.AppendChild(newElement)
                     Else
                         Parent.ChildNodes.Item(5).InnerText = TirarAcento(txt_URL_Rede_Local.Text)
                     End If
                     If Parent.ChildNodes.Count <= 6 Then
-                        Dim newAttr As XmlElement = xmlDoc.CreateElement("origemversao")
+                        Dim newElement As XmlElement = xmlDoc.CreateElement("origemversao")
                         ' The Integer index becomes InnerText through implicit conversion, e.g. 1
                         ' is stored as "1".
-                        newAttr.InnerText = cmb_VersaoDownload.SelectedIndex
-                        Parent.AppendChild(newAttr)
+                        newElement.InnerText = cmb_VersaoDownload.SelectedIndex
+                        Parent.AppendChild(newElement)
                     Else
                         Parent.ChildNodes.Item(6).InnerText = cmb_VersaoDownload.SelectedIndex
                     End If
 
                     If Parent.ChildNodes.Count <= 7 Then
-                        Dim newAttr As XmlElement = xmlDoc.CreateElement("instacaoclientPDVStandalone")
-                        newAttr.InnerText = cmb_InstalacaoPDVStandaloneClient.SelectedIndex
-                        Parent.AppendChild(newAttr)
+                        Dim newElement As XmlElement = xmlDoc.CreateElement("instacaoclientPDVStandalone")
+                        newElement.InnerText = cmb_InstalacaoPDVStandaloneClient.SelectedIndex
+                        Parent.AppendChild(newElement)
                     Else
                         Parent.ChildNodes.Item(7).InnerText = cmb_InstalacaoPDVStandaloneClient.SelectedIndex
                     End If
