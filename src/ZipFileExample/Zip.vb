@@ -16,11 +16,11 @@ Class Zip
     Public Shared Function ExtractAll(ByVal source As String, ByVal destination As String) As Integer
         Dim theEntry As ZipEntry = Nothing
         Dim inZip As ZipInputStream = Nothing
+        Dim directoryName As String = Nothing
         Dim fileName As String = Nothing
-        Dim newFilePath As String = Nothing
 
         Dim totFiles As Integer = 0
-        Dim destinationArq As String = Nothing
+        Dim destinationFolder As String = Nothing
         Try
             inZip = New ZipInputStream(File.OpenRead(source))
 
@@ -40,19 +40,19 @@ Class Zip
                         If Not EntradaDentroDoDestino(destination, theEntry.Name) Then
                             Throw New IOException("Entrada com caminho fora da pasta de destino: " & theEntry.Name)
                         End If
-                        fileName = Path.GetDirectoryName(theEntry.Name)
-                        newFilePath = Path.GetFileName(theEntry.Name)
-                        destinationArq = destination & Path.DirectorySeparatorChar & fileName
+                        directoryName = Path.GetDirectoryName(theEntry.Name)
+                        fileName = Path.GetFileName(theEntry.Name)
+                        destinationFolder = destination & Path.DirectorySeparatorChar & directoryName
 
                         ' A folder entry such as "Docs/" has an empty file name. For it only the
                         ' folder is created, and nothing is counted.
-                        If fileName.Length > 0 Then
-                            If Not Directory.Exists(destinationArq) Then
-                                Directory.CreateDirectory(destinationArq)
+                        If directoryName.Length > 0 Then
+                            If Not Directory.Exists(destinationFolder) Then
+                                Directory.CreateDirectory(destinationFolder)
                             End If
                         End If
 
-                        If newFilePath <> String.Empty Then
+                        If fileName <> String.Empty Then
                             Dim destinationFile As String = destination & Path.DirectorySeparatorChar & theEntry.Name
                             ' The retry reads on from the current stream position, so it is made
                             ' only when the first attempt failed before reading, when deleting or
@@ -64,7 +64,7 @@ Class Zip
                                 DecompressAndWriteFile(destinationFile, inZip)
                             Catch ex As Exception When Not TypeOf ex Is InvalidDataException
                                 ' Arquivo está em uso, salva com sufixo alternativo
-                                DecompressAndWriteFile(Path.Combine(Path.GetDirectoryName(destinationFile), Path.GetFileNameWithoutExtension(newFilePath) & "_Novo" & Path.GetExtension(newFilePath)), inZip)
+                                DecompressAndWriteFile(Path.Combine(Path.GetDirectoryName(destinationFile), Path.GetFileNameWithoutExtension(fileName) & "_Novo" & Path.GetExtension(fileName)), inZip)
                             End Try
                             ' Counts written files only. Folders and skipped libraries are not
                             ' included.
