@@ -15,10 +15,6 @@ Public Class Download_Arquivos
 
             frm_Principal.st_Status.Text = "Aguarde... Download arquivo [ " + Ds_Arquivo + " ]"
 
-            frm_Principal.st_Status.Text = "Aguarde... Download arquivo [ " + Ds_Arquivo + " ]"
-
-            frm_Principal.st_Status.Text = "Aguarde... Download arquivo [ " + Ds_Arquivo + " ]"
-
             ' Assigning the WithEvents field moves the handlers to the new client; the one it
             ' replaces is released first.
             WC.Dispose()
