@@ -1596,7 +1596,7 @@ Module Procedures
         End Try
     End Sub
 
-    Public Function Busca_Programa_Aberto() As Boolean
+    Public Function Verifica_Sistema_Encerrado() As Boolean
         Dim Rst_Processo_Aberto As ADODB.Recordset
         Dim X_Sistema_Encerrado As Boolean = False
 

@@ -135,7 +135,7 @@ Partial Public Class frm_Principal
 
     End Function
 
-    Private Function GetVersionDataBase() As String
+    Private Function Pegar_Sufixo_Banco_Limpo() As String
 
         Dim versao As String = "1215"
 

@@ -435,7 +435,7 @@ Partial Public Class frm_Principal
             'Verifica se a database de log já está atualizada
             Call Database_Log.Verifica_Database_Log()
 
-            If Not Busca_Programa_Aberto() Then
+            If Not Verifica_Sistema_Encerrado() Then
                 Exit Sub
             End If
 

@@ -265,7 +265,7 @@ Partial Public Class frm_Principal
                 Variaveis.X_Base_Cliente_Atualizar = True
 
                 If Variaveis.versaoAtualDatabase > 0 AndAlso Variaveis.versaoAtualDatabase < 1216 Then
-                    If Not Conectar_Limpa(GetVersionDataBase()) Then
+                    If Not Conectar_Limpa(Pegar_Sufixo_Banco_Limpo()) Then
                         Exit Sub
                     End If
                 End If
