@@ -105,7 +105,7 @@ Module Load_Views_Criptografadas
             qrData = Nothing
             System.Windows.Forms.Cursor.Current = Cursors.Default
             ' Only the success path marks the row concluded. On an exception the catch reports it
-            ' and the row keeps cor_Download.
+            ' and the row keeps Cor_Download.
             frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).DefaultCellStyle.BackColor = Cor_Concluido
             frm_Principal.dgv_Banco_Dados.Rows(Nr_Posicao_Atual_DB).Cells("Descricao_DB").Value = "OK. Carregando Views Gerais do Banco de Dados."
 
